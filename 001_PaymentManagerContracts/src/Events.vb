@@ -1,0 +1,66 @@
+''' <summary>
+''' Raised through ITerminal.StatusUpdated; it carries only the terminal and has no separate sender.
+''' </summary>
+Public Class TerminalStatusUpdatedEventArgs
+
+    Inherits EventArgs
+
+    Public Property Terminal() As ITerminal
+
+End Class
+
+Public Class NewPaymentEventArgs
+
+    Inherits EventArgs
+
+    ''' <summary>
+    ''' Sender is typed as Object, so handlers must cast it before use, as with the other argument
+    ''' classes below.
+    ''' </summary>
+    Public Property Sender() As Object
+
+    Public Property Payment() As IPayment
+
+End Class
+
+Public Class PaymentUpdatedEventArgs
+    Inherits EventArgs
+
+    Public Property Sender() As Object
+
+    Public Property Payment() As IPayment
+
+End Class
+
+Public Class PaymentDeletedEventArgs
+    Inherits EventArgs
+
+    Public Property Sender() As Object
+
+    Public Property Payment() As IPayment
+End Class
+
+Public Class ClientDisconnectedEventArgs
+    Inherits EventArgs
+
+    Public Property Sender() As Object
+
+    Public Property Client() As ISocketClient
+
+End Class
+
+Public Class TerminalConnectedEventArgs
+    Inherits EventArgs
+
+    Public Property Sender() As Object
+    Public Property Terminal() As ITerminal
+
+End Class
+
+Public Class TerminalDisconnectedEventArgs
+    Inherits EventArgs
+
+    Public Property Sender() As Object
+    Public Property Terminal() As ITerminal
+
+End Class

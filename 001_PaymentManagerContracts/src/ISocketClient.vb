@@ -1,0 +1,24 @@
+Public Interface ISocketClient
+    Inherits IClient
+
+    Event ClientDisconnected As EventHandler(Of ClientDisconnectedEventArgs)
+
+    ReadOnly Property [Connected]() As Boolean
+
+    Property [IPAddress]() As String
+
+    Property [IncomingPortNumber]() As Integer
+
+    Property [DefaultPortNumber]() As Integer
+
+
+    ''' <summary>
+    ''' This three-argument Send is hidden by the Shadows overloads in ITerminalSocketClient.
+    ''' </summary>
+    Function Send(ByVal message As String,
+                  ByVal receive As Boolean,
+                  ByVal forceNewSocket As Boolean) As Boolean
+
+    Sub Disconnect()
+
+End Interface

@@ -1,0 +1,16 @@
+Public Interface ITextClient
+
+    Inherits IClient
+
+    Property [InputFileName]() As String
+
+    ''' <summary>
+    ''' Unlike ISocketClient.Send, this takes only the message, with no receive or new-socket
+    ''' options.
+    ''' </summary>
+    Function Send(ByVal message As String) As Boolean
+
+
+    Property [Settings]() As ISettings
+
+End Interface

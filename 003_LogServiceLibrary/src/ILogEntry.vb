@@ -1,0 +1,6 @@
+''' <summary>
+''' A log entry carries its text as a settable string.
+''' </summary>
+Public Interface ILogEntry
+    Property LogText() As String
+End Interface
