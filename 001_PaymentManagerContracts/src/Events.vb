@@ -64,3 +64,52 @@ Public Class TerminalDisconnectedEventArgs
     Public Property Terminal() As ITerminal
 
 End Class
+
+Public Class MessageReceivedEventArgs
+    Inherits EventArgs
+
+    Public Property Client() As IClient
+    Public Property Message() As String
+    Public Property InputFileName() As String
+
+End Class
+
+Public Class MessageCompletedEventArgs
+    Inherits EventArgs
+
+End Class
+
+Public Class NewFileEventArgs
+    Inherits EventArgs
+
+    Public Property Client() As ITextClient
+    Public Property Wildcard() As String
+
+End Class
+
+Public Class ClientConnectedEventArgs
+    Inherits EventArgs
+
+    Public Property Socket() As System.Net.Sockets.Socket
+
+End Class
+
+Public Class LogToClientEventArgs
+    Inherits EventArgs
+
+    Public Property LogText() As String
+
+End Class
+
+Public Class POSStatusChangedEventArgs
+    Inherits EventArgs
+
+    Public Property POS() As IPOS
+    Public Property Status() As POSStatus
+
+End Class
+
+Public Class ShutdownEventArgs
+    Inherits EventArgs
+
+End Class

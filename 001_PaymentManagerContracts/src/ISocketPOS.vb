@@ -17,6 +17,29 @@ Public Enum POSStatus
 
     DISCONNECTED
 
+
+    Ready = CONNECTED
+
+    ReadyToWork = CONNECTED
+
+    POS_Available = CONNECTED
+
+    Processing = BUSY
+
+    Offline = DISCONNECTED
+
+    POS_Offline = DISCONNECTED
+
+    ShuttingDown = SHUTDOWN
+
+    POS_Error = SHUTDOWN
+
+    Initialising
+
+    ConnectingManager = Initialising
+
+    POS_Connecting = Initialising
+
 End Enum
 
 

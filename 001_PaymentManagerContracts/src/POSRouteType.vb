@@ -5,4 +5,8 @@ Public Enum POSRouteType
     ''' </summary>
     SOCKET
     TEXT
+    SocketPOS = SOCKET
+    IP = SOCKET
+    TextPOS = TEXT
+    TextFile = TEXT
 End Enum

@@ -21,4 +21,23 @@ Public Enum PaymentStatus
 
     PART_PAID
 
+
+    OUTSTANDING = WAITING
+
+    Idle = WAITING
+
+    Pending_Authorization = WAITING
+
+    Processing = TO_BE_SENT
+
+    COMPLETED = PROCESSED
+
+    PARTLY_PAID = PART_PAID
+
+    Deleted = CANCELLED
+
+    APPROVED
+
+    OUTSTANDING_ON_AO
+
 End Enum

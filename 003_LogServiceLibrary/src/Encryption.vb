@@ -19,7 +19,7 @@ Public Class Encryption
     Private _mPercent As Integer
     
     Private _mBase64IV As String = ("54DYA3extuk=")
-    Private _mBase64KEY As String = ("YOUR_BASE64_KEY_HERE")
+    Private _mBase64KEY As String = ("3HoHwQBDwIuMtNuna5ZwFpsZyBhUmhJe")
     Private _mSymmetricAlgorithm As System.Security.Cryptography.SymmetricAlgorithm
 #End Region
 #Region "New"

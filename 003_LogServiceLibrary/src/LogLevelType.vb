@@ -6,4 +6,12 @@ Public Enum LogLevelType
     ''' </summary>
     [Error] = 2
     Notification = 3
+    Info = Standard
+    Normal = Standard
+    Information = Standard
+    Minimum = Debug
+    Fine = Debug
+    All = Debug
+    ErrorMessage = [Error]
+    FatalError = [Error]
 End Enum

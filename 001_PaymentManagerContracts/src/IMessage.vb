@@ -1,0 +1,34 @@
+''' <summary>
+''' A request from a client with its response, its sender and its receiver.
+''' </summary>
+Public Interface IMessage
+
+    Event MessageCompleted As EventHandler(Of MessageCompletedEventArgs)
+
+    Property [Request]() As String
+
+    Property [Response]() As String
+
+    ReadOnly Property [MessageType]() As MessageType
+
+    Property [MessageProcessor]() As IMessageProcessor
+
+    Property [RequestContents]() As String()
+
+    Property [ResponseContents]() As String()
+
+    Property [Sender]() As IClient
+
+    Property [Receiver]() As IClient
+
+    Property [Status]() As MessageStatus
+
+    Property [Payment]() As IPayment
+
+End Interface
+
+Public Interface IMessageProcessor
+
+    Sub ProcessMessage()
+
+End Interface
