@@ -6,6 +6,7 @@ Public Class TerminalStatusUpdatedEventArgs
     Inherits EventArgs
 
     Public Property Terminal() As ITerminal
+    Public Property Status() As TerminalStatus
 
 End Class
 
@@ -38,6 +39,7 @@ Public Class PaymentDeletedEventArgs
     Public Property Sender() As Object
 
     Public Property Payment() As IPayment
+    Public Property PaymentId() As Decimal
 End Class
 
 Public Class ClientDisconnectedEventArgs
@@ -54,6 +56,10 @@ Public Class TerminalConnectedEventArgs
 
     Public Property Sender() As Object
     Public Property Terminal() As ITerminal
+    Public Property IPAddress() As String
+    Public Property WaiterId() As String
+    Public Property Reference() As String
+    Public Property Operation() As TerminalOperation
 
 End Class
 
@@ -62,6 +68,7 @@ Public Class TerminalDisconnectedEventArgs
 
     Public Property Sender() As Object
     Public Property Terminal() As ITerminal
+    Public Property IPAddress() As String
 
 End Class
 

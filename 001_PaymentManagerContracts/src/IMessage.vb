@@ -25,6 +25,10 @@ Public Interface IMessage
 
     Property [Payment]() As IPayment
 
+    ReadOnly Property [SocketClient]() As ISocketClient
+
+    ReadOnly Property [TextClient]() As ITextClient
+
 End Interface
 
 Public Interface IMessageProcessor

@@ -1,5 +1,9 @@
 Public Interface IProcessor
 
+    Property UIClient() As IUserInterfaceManager
+
+    Sub Restart()
+
     Sub Start()
 
     Sub [Stop](ByVal shutdownGui As Boolean)

@@ -19,5 +19,7 @@ Public Interface ISender
     ''' </summary>
     Property [SenderType]() As SenderType
 
+    Property [EmployeeId]() As String
+
 
 End Interface

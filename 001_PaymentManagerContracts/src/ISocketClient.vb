@@ -5,6 +5,10 @@ Public Interface ISocketClient
 
     ReadOnly Property [Connected]() As Boolean
 
+    Property [LastReceived]() As String
+
+    Property [LastSent]() As String
+
     Property [IPAddress]() As String
 
     Property [IncomingPortNumber]() As Integer

@@ -2,15 +2,19 @@ Public Interface ITerminalSocketClient
     Inherits ISocketClient
 
     ''' <summary>
-    ''' Shadows hides every base Send by name. Through this interface the three-argument
-    ''' ISocketClient.Send is not callable without a cast to ISocketClient.
+    ''' These overload the three-argument ISocketClient.Send, which stays callable through this interface.
     ''' </summary>
-    Shadows Function Send(ByVal message As String,
+    ''' <summary>
+    ''' The address of the till that this terminal's requests are answered for.
+    ''' </summary>
+    Property [DefaultPosIPAddress]() As String
+
+    Overloads Function Send(ByVal message As String,
                ByVal messageType As String,
                ByVal size As Integer,
                ByVal forceNewSocket As Boolean) As Boolean
 
-    Shadows Function Send(ByVal message As String,
+    Overloads Function Send(ByVal message As String,
                           ByVal messageType As String,
                           ByVal size As Integer,
                           ByVal forceNewSocket As Boolean,

@@ -4,6 +4,12 @@ Public Interface ITextClient
 
     Property [InputFileName]() As String
 
+    Property [LastReceived]() As String
+
+    Property [LastSent]() As String
+
+    Sub ProcessFile()
+
     ''' <summary>
     ''' Unlike ISocketClient.Send, this takes only the message, with no receive or new-socket
     ''' options.

@@ -87,13 +87,13 @@ Public Class Message
 
     Public Property Payment As IPayment Implements IMessage.Payment
 
-    Public ReadOnly Property SocketClient As ISocketClient
+    Public ReadOnly Property SocketClient As ISocketClient Implements IMessage.SocketClient
         Get
             Return TryCast(Sender, ISocketClient)
         End Get
     End Property
 
-    Public ReadOnly Property TextClient As ITextClient
+    Public ReadOnly Property TextClient As ITextClient Implements IMessage.TextClient
         Get
             Return TryCast(Sender, ITextClient)
         End Get

@@ -55,13 +55,13 @@ Public MustInherit Class POSChannel
     '''  Abstract method for close bill. 
     ''' </summary>
     ''' <remarks></remarks>
-    Public MustOverride Sub CloseBill(ByVal closeBillMessage As String)
+    Public MustOverride Sub CloseBill(ByVal closeBillMessage As String) Implements IPOSChannel.CloseBill
 
     ''' <summary>
     '''  Abstract method for waiter validation. 
     ''' </summary>
     ''' <remarks></remarks>
-    Public MustOverride Function ValidateWaiterId(ByVal waiterIdMessage As String, ByVal terminalSocketClient As ITerminalSocketClient) As String
+    Public MustOverride Function ValidateWaiterId(ByVal waiterIdMessage As String, ByVal terminalSocketClient As ITerminalSocketClient) As String Implements IPOSChannel.ValidateWaiterId
 
     ''' <summary>
     '''  Method to process message. 

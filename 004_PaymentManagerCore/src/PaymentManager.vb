@@ -544,7 +544,7 @@ Public Class PaymentManager
     ''' <param name="id">The payment id</param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function GetReferenceByPaymentId(ByVal id As Decimal) As String
+    Public Function GetReferenceByPaymentId(ByVal id As Decimal) As String Implements IPaymentManager.GetReferenceByPaymentId
         Try
             For Each payment As IPayment In Me.mPayments
                 If payment.Id = id Then Return payment.Reference
@@ -693,7 +693,7 @@ Public Class PaymentManager
     ''' <param name="sender">The client object</param>
     ''' <returns>The payment</returns>
     ''' <remarks></remarks>
-    Public Function GetPaymentBySender(ByVal sender As IClient) As IPayment
+    Public Function GetPaymentBySender(ByVal sender As IClient) As IPayment Implements IPaymentManager.GetPaymentBySender
         If sender.ClientType = ClientType.SOCKET Then
             Return Me.GetPaymentForSocketClient(sender)
         Else

@@ -9,7 +9,7 @@ Public Class PaymentMessage
     Implements IPaymentMessage
 
     Public Property TransactionValue As String Implements IPaymentMessage.TransactionValue
-    Public Property CashBack As String Implements IPaymentMessage.CashBackValue
+    Public Property CashBack As String Implements IPaymentMessage.CashBack
     Public Property AccountNumber As String Implements IPaymentMessage.AccountNumber
     Public Property AuthorizationCode As String Implements IPaymentMessage.AuthorizationCode
     Public Property AuthorizationSource As String Implements IPaymentMessage.AuthorizationSource

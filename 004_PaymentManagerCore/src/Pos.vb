@@ -100,14 +100,14 @@ Public MustInherit Class Pos
     '''  Abstract method for close bill. 
     ''' </summary>
     ''' <remarks></remarks>
-    Public MustOverride Sub CloseBill(ByVal closeBillMessage As String)
+    Public MustOverride Sub CloseBill(ByVal closeBillMessage As String) Implements IPOS.CloseBill
 
 
     ''' <summary>
     '''  Abstract method for waiter validation. 
     ''' </summary>
     ''' <remarks></remarks>
-    Public MustOverride Function ValidateWaiterId(ByVal waiterIdMessage As String, ByVal terminalSocketClient As ITerminalSocketClient) As String
+    Public MustOverride Function ValidateWaiterId(ByVal waiterIdMessage As String, ByVal terminalSocketClient As ITerminalSocketClient) As String Implements IPOS.ValidateWaiterId
 
     ''' <summary>
     '''  Abstract method for  validating sender. 

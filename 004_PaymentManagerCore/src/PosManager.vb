@@ -22,7 +22,7 @@ Public Class PosManager : Implements IPOSManager
     Private mTerminalManager As ITerminalManager
 
 #Region "Private Shared MEMBERS"
-    Private Shared mSettings As ISettings
+    Private Shared mSettings As PaymentManagerContracts.ISettings
 #End Region
 
 #Region "EVENTS"
@@ -42,7 +42,7 @@ Public Class PosManager : Implements IPOSManager
 
 #Region "Constructor"
     Public Sub New(ByVal logger As ILogger, ByVal paymentManager As IPaymentManager, _
-                   ByVal terminalManager As ITerminalManager, ByVal settings As ISettings)
+                   ByVal terminalManager As ITerminalManager, ByVal settings As PaymentManagerContracts.ISettings)
         mLogger = logger
         mSettings = settings
         mPaymentManager = paymentManager

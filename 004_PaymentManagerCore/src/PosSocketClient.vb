@@ -38,7 +38,7 @@ Public Class PosSocketClient
                 Exit Try
             End If
             If Not Me.Socket.Connected Then
-                Dim e As New ClientDisconnectedEventArgs
+                Dim e As New PaymentManagerContracts.ClientDisconnectedEventArgs
                 e.Client = Me
                 OnClientDisconnected(e)
                 Exit Try
@@ -66,13 +66,13 @@ Public Class PosSocketClient
 
                 Buffer1 = Nothing
             Else
-                Dim e As New ClientDisconnectedEventArgs
+                Dim e As New PaymentManagerContracts.ClientDisconnectedEventArgs
                 e.Client = Me
                 OnClientDisconnected(e)
                 Exit Try
             End If
             If Not Me.Socket.Connected Then
-                Dim e As New ClientDisconnectedEventArgs
+                Dim e As New PaymentManagerContracts.ClientDisconnectedEventArgs
                 e.Client = Me
                 OnClientDisconnected(e)
                 Exit Try
@@ -81,7 +81,7 @@ Public Class PosSocketClient
             ' raised as its own message.
             Me.Socket.BeginReceive(Me.Buffer, 0, 4096, SocketFlags.None, AddressOf Me.StartReceive, Nothing)
         Catch ex As Exception
-            Dim e As New ClientDisconnectedEventArgs
+            Dim e As New PaymentManagerContracts.ClientDisconnectedEventArgs
             e.Client = Me
             OnClientDisconnected(e)
         End Try

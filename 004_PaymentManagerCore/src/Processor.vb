@@ -22,7 +22,7 @@ Public Class Processor
     ''' <summary>
     ''' Shared, so every Processor instance uses the same settings.
     ''' </summary>
-    Shared mSettings As ISettings
+    Shared mSettings As PaymentManagerContracts.ISettings
 
     Public Property UIClient As IUserInterfaceManager Implements IProcessor.UIClient
 

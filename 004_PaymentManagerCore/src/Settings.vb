@@ -7,7 +7,7 @@ Imports PaymentManagerContracts
 ''' the rest of the program uses.
 ''' </summary>
 Public Class Settings
-    Implements ISettings, IPaymentManagerConfiguration
+    Implements PaymentManagerContracts.ISettings, IPaymentManagerConfiguration
 
     Private mConfiguration As System.Configuration.Configuration
     ''' <summary>
@@ -112,7 +112,7 @@ Public Class Settings
         modGlobal.LegacyMode = EntryPointConfiguration.LegacyMode
     End Sub
 
-    Property LogPath As String Implements ISettings.LogPath
+    Property LogPath As String Implements PaymentManagerContracts.ISettings.LogPath
 
     ''' <summary>
     ''' Compares LogPath without regard to case, plus the five settings objects. POS routes are not
@@ -154,7 +154,7 @@ Public Class Settings
     ''' serializer the concrete class.
     ''' </summary>
     <System.Xml.Serialization.XmlIgnore> _
-    Private Property mCloseBillSettings As IPOSSettings Implements ISettings.CloseBillSettings
+    Private Property mCloseBillSettings As IPOSSettings Implements PaymentManagerContracts.ISettings.CloseBillSettings
 
     Public Property CloseBillSettings As CloseBillSettings
         Get
@@ -177,7 +177,7 @@ Public Class Settings
     End Property
 
     <System.Xml.Serialization.XmlIgnore> _
-    Private Property mPOSRoutes As IPOSRoutes Implements ISettings.POSRoutes
+    Private Property mPOSRoutes As IPOSRoutes Implements PaymentManagerContracts.ISettings.POSRoutes
 
     ''' <summary>
     ''' Same pattern as CloseBillSettings: the interface member must hold a POSRouteCollection.
@@ -200,7 +200,7 @@ Public Class Settings
         End Set
     End Property
     <System.Xml.Serialization.XmlIgnore> _
-    Private Property mEntrypointSettings As IEntryPointSettings Implements ISettings.EntryPointSettings
+    Private Property mEntrypointSettings As IEntryPointSettings Implements PaymentManagerContracts.ISettings.EntryPointSettings
 
     Public Property EntrypointSettings As EntrypointSettings
         Get
@@ -221,7 +221,7 @@ Public Class Settings
     End Property
 
     <System.Xml.Serialization.XmlIgnore> _
-    Private Property mTextSettings As ITextSettings Implements ISettings.TextSettings
+    Private Property mTextSettings As ITextSettings Implements PaymentManagerContracts.ISettings.TextSettings
 
     Public Property TextSettings As TextSettings
         Get
@@ -241,7 +241,7 @@ Public Class Settings
         End Set
     End Property
     <System.Xml.Serialization.XmlIgnore> _
-    Private Property mVATSettings As IVATSettings Implements ISettings.VATSettings
+    Private Property mVATSettings As IVATSettings Implements PaymentManagerContracts.ISettings.VATSettings
 
     Public Property VATSettings As VATSettings
         Get
@@ -261,7 +261,7 @@ Public Class Settings
         End Set
     End Property
     <System.Xml.Serialization.XmlIgnore> _
-    Private Property mWaiterValidationSettings As IPOSSettings Implements ISettings.WaiterValidationSettings
+    Private Property mWaiterValidationSettings As IPOSSettings Implements PaymentManagerContracts.ISettings.WaiterValidationSettings
 
     Public Property WaiterValidationSettings As WaiterValidationSettings
         Get

@@ -12,23 +12,23 @@ Public Class SettingsManager : Implements ISettingsManager
 #Region "PRIVATE MEMBERS"
     Private mProgressPercentage As Integer
     Private mProcessor As Processor
-    Private mSettings As ISettings
+    Private mSettings As PaymentManagerContracts.ISettings
 
 #End Region
 
 #Region "PUBLIC MEMBERS"
-    Public Property Settings As ISettings Implements ISettingsManager.Settings
+    Public Property Settings As PaymentManagerContracts.ISettings Implements ISettingsManager.Settings
         Get
             Return mSettings
         End Get
-        Set(value As ISettings)
+        Set(value As PaymentManagerContracts.ISettings)
             mSettings = value
         End Set
     End Property
 #End Region
 
 #Region "CONSTRUCTOR"
-    Public Sub New(ByVal processor As Processor, ByVal settings As ISettings)
+    Public Sub New(ByVal processor As Processor, ByVal settings As PaymentManagerContracts.ISettings)
         mProcessor = processor
         mSettings = settings
     End Sub
@@ -50,7 +50,7 @@ Public Class SettingsManager : Implements ISettingsManager
         mProgressPercentage = 0
         Thread.Sleep(1000)
         ' Deserialized as the concrete Settings type, not the interface.
-        Dim newSettings As ISettings = Utilities.XmlDeserializeObject(Of Settings)(value)
+        Dim newSettings As PaymentManagerContracts.ISettings = Utilities.XmlDeserializeObject(Of Settings)(value)
         mProgressPercentage = 10
         Thread.Sleep(1000)
         ' Identical settings return False without writing or restarting, and progress is left at

@@ -17,7 +17,7 @@ Public MustInherit Class SocketClient
 
     Public Event MessageReceived As EventHandler(Of MessageReceivedEventArgs) Implements IClient.MessageReceived
 
-    Public Event ClientDisconnected As EventHandler(Of ClientDisconnectedEventArgs) Implements IClient.ClientDisconnected
+    Public Event ClientDisconnected As EventHandler(Of PaymentManagerContracts.ClientDisconnectedEventArgs) Implements ISocketClient.ClientDisconnected
 
     Private mLogger As ILogger
 
@@ -153,7 +153,7 @@ Public MustInherit Class SocketClient
     ''' text goes out as raw UTF-8 with no length prefix or terminator. A send exception is logged
     ''' and returns False without further attempts.
     ''' </summary>
-    Public Overridable Function Send(ByVal message As String, ByVal receive As Boolean, ByVal forceNewSocket As Boolean) As Boolean Implements IClient.Send
+    Public Overridable Function Send(ByVal message As String, ByVal receive As Boolean, ByVal forceNewSocket As Boolean) As Boolean Implements ISocketClient.Send
         Try
             For attempt = 1 To 3
 
@@ -181,7 +181,7 @@ Public MustInherit Class SocketClient
     ''' <summary>
     ''' Makes a single connect attempt. Exceptions are turned into False and are not logged.
     ''' </summary>
-    Public Function Send(ByVal data As Byte(), ByVal receive As Boolean) As Boolean Implements IClient.Send
+    Public Function Send(ByVal data As Byte(), ByVal receive As Boolean) As Boolean
         Try
             If Connect() Then
 
@@ -218,13 +218,13 @@ Public MustInherit Class SocketClient
             If Socket Is Nothing Then Return
 
             If Not Socket.Connected Then
-                OnClientDisconnected(New ClientDisconnectedEventArgs() With {.Client = Me})
+                OnClientDisconnected(New PaymentManagerContracts.ClientDisconnectedEventArgs() With {.Client = Me})
                 Return
             End If
 
             Dim numberOfBytesRead = Socket.EndReceive(ar)
             If numberOfBytesRead = 0 Then
-                OnClientDisconnected(New ClientDisconnectedEventArgs() With {.Client = Me})
+                OnClientDisconnected(New PaymentManagerContracts.ClientDisconnectedEventArgs() With {.Client = Me})
                 Return
             End If
             ' A read of exactly one byte is neither decoded nor raised, but receiving continues.
@@ -256,18 +256,18 @@ Public MustInherit Class SocketClient
             End If
 
             If Not Socket.Connected Then
-                OnClientDisconnected(New ClientDisconnectedEventArgs() With {.Client = Me})
+                OnClientDisconnected(New PaymentManagerContracts.ClientDisconnectedEventArgs() With {.Client = Me})
                 Return
             End If
 
             Socket.BeginReceive(Me.Buffer, 0, 4096, SocketFlags.None, _
                                                New AsyncCallback(AddressOf StartReceive), Nothing)
         Catch ex As Exception
-            OnClientDisconnected(New ClientDisconnectedEventArgs() With {.Client = Me})
+            OnClientDisconnected(New PaymentManagerContracts.ClientDisconnectedEventArgs() With {.Client = Me})
         End Try
     End Sub
 
-    Protected Overridable Sub OnClientDisconnected(ByVal e As ClientDisconnectedEventArgs)
+    Protected Overridable Sub OnClientDisconnected(ByVal e As PaymentManagerContracts.ClientDisconnectedEventArgs)
         RaiseEvent ClientDisconnected(Me, e)
     End Sub
 

@@ -26,7 +26,7 @@ Public Class SocketPOS
     ''' <summary>
     ''' Only POSSocket clients are accepted. Anything else throws before Status changes.
     ''' </summary>
-    Public Sub ConnectSocketPos(ByVal client As ISocketClient)
+    Public Sub ConnectSocketPos(ByVal client As ISocketClient) Implements ISocketPOS.ConnectSocketPos
         If client IsNot Nothing AndAlso client.ClientType = ClientType.POSSocket Then
             AddHandler client.ClientDisconnected, AddressOf ClientDisconnectedEventHandler
             AddHandler client.MessageReceived, AddressOf MessageReceivedEventHandler
@@ -36,7 +36,7 @@ Public Class SocketPOS
         Status = POSStatus.ReadyToWork
     End Sub
 
-    Public Sub DisconnectPos()
+    Public Sub DisconnectPos() Implements ISocketPOS.DisconnectPos
         ' Waits about 5 s, polling every second, for a running waiter validation to end. Status
         ' becomes Disconnected either way.
         Dim timer As DateTime = Date.Now.AddSeconds(5)
@@ -52,7 +52,7 @@ Public Class SocketPOS
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub ClientDisconnectedEventHandler(ByVal sender As Object, ByVal e As ClientDisconnectedEventArgs)
+    Private Sub ClientDisconnectedEventHandler(ByVal sender As Object, ByVal e As PaymentManagerContracts.ClientDisconnectedEventArgs)
         Status = POSStatus.Disconnected
         ' Unsubscribing both handlers stops the dropped client from reaching this POS. The sender
         ' is assumed to be an ISocketClient.

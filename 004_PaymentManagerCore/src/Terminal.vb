@@ -10,15 +10,15 @@ Public Class Terminal
     Implements ITerminal, ISender
 
     Public Event StatusUpdated As EventHandler(Of TerminalStatusUpdatedEventArgs) Implements ITerminal.StatusUpdated
-    Public Event TerminalConnected As EventHandler(Of TerminalConnectedEventArgs)
-    Public Event TerminalDisconnected As EventHandler(Of TerminalDisconnectedEventArgs)
+    Public Event TerminalConnected As EventHandler(Of TerminalConnectedEventArgs) Implements ITerminal.TerminalConnected
+    Public Event TerminalDisconnected As EventHandler(Of TerminalDisconnectedEventArgs) Implements ITerminal.TerminalDisconnected
 
     Private mClient As ITerminalSocketClient
     Private mPaymentManager As IPaymentManager
     Private mLogger As ILogger
     Private mStatus As TerminalStatus
     Private mTerminalMessageProcessor As ITerminalChannel
-    Private mSettings As ISettings
+    Private mSettings As PaymentManagerContracts.ISettings
 
     Public Property IPAddress As String Implements ITerminal.IPAddress
     Public Property PortNumber As Integer Implements ITerminal.PortNumber
@@ -52,7 +52,7 @@ Public Class Terminal
 
     Public Property [Operation] As TerminalOperation Implements PaymentManagerContracts.ITerminal.Operation
     Public Property PaymentReference As String Implements PaymentManagerContracts.ITerminal.PaymentReference
-    Public Property EmployeeId As String Implements ISender.EmployeeId
+    Public Property EmployeeId As String Implements ISender.EmployeeId, ITerminal.EmployeeId
     Public Property SenderType As SenderType Implements ISender.SenderType
 
     Public Sub New()
@@ -64,7 +64,7 @@ Public Class Terminal
     ''' logger must not be Nothing. A client that is not an ITerminalSocketClient fails the CType
     ''' with InvalidCastException.
     ''' </summary>
-    Public Sub New(ByVal ip As String, ByVal port As Integer, ByVal client As IClient, ByVal paymentManager As IPaymentManager, ByVal logger As ILogger, ByVal settings As ISettings)
+    Public Sub New(ByVal ip As String, ByVal port As Integer, ByVal client As IClient, ByVal paymentManager As IPaymentManager, ByVal logger As ILogger, ByVal settings As PaymentManagerContracts.ISettings)
         mLogger = logger
         If SharedValidators.ValidateIPAddress(ip) Then
             If SharedValidators.ValidatePortNumber(port) Then
@@ -108,7 +108,7 @@ Public Class Terminal
         mTerminalMessageProcessor = New TerminalMessageProcessor(mLogger, Me, mPaymentManager, mSettings)
     End Sub
 
-    Public Sub DisconnectTerminal()
+    Public Sub DisconnectTerminal() Implements ITerminal.DisconnectTerminal
         ' Polls once a second for up to 20 seconds while Busy, then forces Idle and waits another
         ' 5 seconds. The calling thread can block for about 25 seconds.
         Dim timeout As DateTime = Date.Now.AddSeconds(20)
@@ -124,7 +124,7 @@ Public Class Terminal
     End Sub
 
 
-    Private Sub ClientDisconnectedEventHandler(ByVal sender As Object, ByVal e As ClientDisconnectedEventArgs)
+    Private Sub ClientDisconnectedEventHandler(ByVal sender As Object, ByVal e As PaymentManagerContracts.ClientDisconnectedEventArgs)
         ' The setter already raises TerminalDisconnected. StatusUpdated below reports Disconnected
         ' as a separate event.
         Me.Status = TerminalStatus.Disconnected

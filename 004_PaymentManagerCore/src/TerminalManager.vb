@@ -45,7 +45,7 @@ Public Class TerminalManager
   ''' The worker always treats item 0 as the head of the queue. GetNextPaymentToSend locks on this
   ''' list object, so other writers must lock on the same object to be excluded.
   ''' </summary>
-  Public Property ListOfPaymentsToSend As List (Of PaymentManagerContracts.IPayment) = New List(Of IPayment)
+  Public Property ListOfPaymentsToSend As List (Of PaymentManagerContracts.IPayment) = New List(Of IPayment) Implements ITerminalManager.ListOfPaymentsToSend
 
     ' Connected terminals
     Public Property ConnectedTerminals As String _

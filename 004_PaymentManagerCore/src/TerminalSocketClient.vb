@@ -45,7 +45,7 @@ Public Class TerminalSocketClient
                 ' A closed socket ends the receive chain here. No new BeginReceive is issued, and
                 ' listeners get ClientDisconnected.
                 If Socket.Connected = False Then
-                    Dim args As New ClientDisconnectedEventArgs()
+                    Dim args As New PaymentManagerContracts.ClientDisconnectedEventArgs()
                     args.Client = Me
                     MyBase.OnClientDisconnected(args)
                     Return
@@ -62,7 +62,7 @@ Public Class TerminalSocketClient
             ' EndReceive returning 0 means the remote side closed the connection.
             If length < 1 Then
                 'Raise the disconnection event to close the client
-                Dim args As New ClientDisconnectedEventArgs()
+                Dim args As New PaymentManagerContracts.ClientDisconnectedEventArgs()
                 args.Client = Me
                 MyBase.OnClientDisconnected(args)
                 Return
@@ -127,7 +127,7 @@ Public Class TerminalSocketClient
         Catch ex As Exception
             ' Every failure, including the "-142" timeout and socket errors in EndReceive, is
             ' reported as a disconnection. The exception itself is not logged.
-            Dim args As New ClientDisconnectedEventArgs()
+            Dim args As New PaymentManagerContracts.ClientDisconnectedEventArgs()
             args.Client = Me
             MyBase.OnClientDisconnected(args)
         End Try
@@ -399,6 +399,8 @@ Public Class TerminalSocketClient
         End Try
     End Function
 #End Region
+
+    Public Property DefaultPosIPAddress As String Implements ITerminalSocketClient.DefaultPosIPAddress
 
     Public Overrides ReadOnly Property ClientType As PaymentManagerContracts.ClientType
         Get

@@ -11,7 +11,7 @@ Imports System.Globalization
 Public Class TextClient
     Implements PaymentManagerContracts.ITextClient
 
-    Public Event MessageReceivedHandler As EventHandler(Of PaymentManagerContracts.MessageReceivedEventArgs) Implements IClient.MessageReceivedHandler
+    Public Event MessageReceived As EventHandler(Of PaymentManagerContracts.MessageReceivedEventArgs) Implements IClient.MessageReceived
 
     Private mLogger As PaymentManagerContracts.ILogger
 
@@ -78,7 +78,7 @@ Public Class TextClient
     Public Sub ProcessFile() Implements PaymentManagerContracts.ITextClient.ProcessFile
 
         mLogger.WriteLog("RX : " & Me.InputFileName & " message : " & Me.mMessage, 0, LogLevelType.Info)
-        RaiseEvent MessageReceivedHandler(Me, New PaymentManagerContracts.MessageReceivedEventArgs With {.Client = Me, .Message = mMessage, .InputFileName = Me.InputFileName})
+        RaiseEvent MessageReceived(Me, New PaymentManagerContracts.MessageReceivedEventArgs With {.Client = Me, .Message = mMessage, .InputFileName = Me.InputFileName})
         System.IO.File.Delete(Me.InputFileName)
 
     End Sub

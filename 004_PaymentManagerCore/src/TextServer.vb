@@ -8,9 +8,10 @@ Imports PaymentManagerContracts
 ''' TextClient.
 ''' </summary>
 Public Class TextServer
+    Implements ITextServer
 
 
-    Public Event NewFileEvent As EventHandler(Of NewFileEventArgs)
+    Public Event NewFileEvent As EventHandler(Of NewFileEventArgs) Implements ITextServer.NewFileEvent
 
     Private Enum Status
         None = 0
@@ -35,7 +36,7 @@ Public Class TextServer
         Me.mWildcard = wildcard
     End Sub
 
-    Public Sub StartServer()
+    Public Sub StartServer() Implements ITextServer.StartServer
         Me.mStatus = Status.Starting
         Me.mLogger.WriteLog("Starting the text server...", 0, LogLevelType.Info)
         Try
@@ -71,7 +72,7 @@ Public Class TextServer
     End Sub
 
 
-    Public Sub StopServer()
+    Public Sub StopServer() Implements ITextServer.StopServer
         Me.mLogger.WriteLog("Stopping the text server...", 0, LogLevelType.Info)
         ' Only the flag changes. The monitor finishes its current batch and sleep before it sees
         ' this.

@@ -15,7 +15,7 @@ Public NotInheritable Class Utilities
     ''' <summary>
     ''' A null value throws ArgumentException. Any serializer error returns an empty string instead.
     ''' </summary>
-    Public Shared Function XmlSerializeObject(ByVal value As Object) As String
+    Public Shared Function XmlSerializeObject(Of T)(ByVal value As T) As String
         If value IsNot Nothing Then
             Try
                 ' Create an XmlSerializer for the object type
