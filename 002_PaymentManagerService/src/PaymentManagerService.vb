@@ -88,7 +88,6 @@ Public Class PaymentManagerService
         Dim smb = New System.ServiceModel.Description.ServiceMetadataBehavior
         ' Metadata is served at the base address, since no separate metadata URL is set.
         smb.HttpGetEnabled = True
-        smb.MetadataExporter.PolicyVersion = System.ServiceModel.Description.PolicyVersion.Policy15
         mServiceHost.Description.Behaviors.Add(smb)
 
         mServiceHost.Open()

@@ -22,7 +22,7 @@ Public NotInheritable Class Utilities
                 Using o As New MemoryStream()
                     ' The serializer is built from the runtime type, so members of a derived class
                     ' are written too.
-                    Dim x As New XmlSerializer(value.GetType())
+                    Dim x As XmlSerializer = CreateSerializer(value.GetType())
                     x.Serialize(o, value)
 
                     Return Encoding.UTF8.GetString(o.ToArray())
@@ -43,7 +43,7 @@ Public NotInheritable Class Utilities
         If value IsNot Nothing Then
             Try
                 Using i As New MemoryStream(Encoding.UTF8.GetBytes(value))
-                    Dim x As New XmlSerializer(GetType(T))
+                    Dim x As XmlSerializer = CreateSerializer(GetType(T))
                     Dim readerSettings As New XmlReaderSettings()
                     ' DTDs are refused and no resolver is set, so parsing never loads outside
                     ' resources.
@@ -59,6 +59,25 @@ Public NotInheritable Class Utilities
         End If
 
         Throw New ArgumentException("Invalid object, cannot serialize")
+    End Function
+
+    ''' <summary>
+    ''' A serializer that leaves out members typed as interfaces (or lists of them) and configuration
+    ''' sections, and knows the concrete classes of an abstract item type such as Pos.
+    ''' </summary>
+    Private Shared Function CreateSerializer(ByVal serializedType As Type) As XmlSerializer
+        Dim itemType As Type = If(serializedType.IsGenericType, serializedType.GetGenericArguments()(0), serializedType)
+        Dim extraTypes = itemType.Assembly.GetTypes().Where(Function(t) itemType.IsAssignableFrom(t) AndAlso t IsNot itemType AndAlso Not t.IsAbstract AndAlso Not t.IsInterface).ToArray()
+        Dim ignoredMembers As New XmlAttributeOverrides()
+        For Each t In extraTypes.Concat({serializedType, itemType}).Distinct()
+            For Each p In t.GetProperties(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.DeclaredOnly)
+                Dim memberType As Type = If(p.PropertyType.IsGenericType, p.PropertyType.GetGenericArguments()(0), p.PropertyType)
+                If memberType.IsInterface OrElse GetType(System.Configuration.ConfigurationElement).IsAssignableFrom(memberType) Then
+                    ignoredMembers.Add(t, p.Name, New XmlAttributes() With {.XmlIgnore = True})
+                End If
+            Next
+        Next
+        Return New XmlSerializer(serializedType, ignoredMembers, extraTypes, Nothing, Nothing)
     End Function
 
     ''' <summary>
