@@ -47,6 +47,10 @@ Public Enum MessageType
 
     [RESULT]
 
+    LOGON
+
+    LOGOFF
+
     ''' <summary>
     ''' Names the code uses for the tokens above.
     ''' </summary>
@@ -64,8 +68,6 @@ Public Enum MessageType
     StopMessage = SHUTDOWN
     GetBillList = BILLLIST
     POSWaiterId = WAITER
-    LOGON
-    LOGOFF
 
 End Enum
 

@@ -17,6 +17,7 @@ Public Enum POSStatus
 
     DISCONNECTED
 
+    Initialising
 
     Ready = CONNECTED
 
@@ -33,8 +34,6 @@ Public Enum POSStatus
     ShuttingDown = SHUTDOWN
 
     POS_Error = SHUTDOWN
-
-    Initialising
 
     ConnectingManager = Initialising
 

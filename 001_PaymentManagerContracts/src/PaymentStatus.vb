@@ -21,6 +21,10 @@ Public Enum PaymentStatus
 
     PART_PAID
 
+    APPROVED
+
+    OUTSTANDING_ON_AO
+
 
     OUTSTANDING = WAITING
 
@@ -35,9 +39,5 @@ Public Enum PaymentStatus
     PARTLY_PAID = PART_PAID
 
     Deleted = CANCELLED
-
-    APPROVED
-
-    OUTSTANDING_ON_AO
 
 End Enum
