@@ -17,7 +17,7 @@ Public Interface ISocketClient
 
 
     ''' <summary>
-    ''' This three-argument Send is hidden by the Shadows overloads in ITerminalSocketClient.
+    ''' ITerminalSocketClient overloads this three-argument Send with its block-protocol forms.
     ''' </summary>
     Function Send(ByVal message As String,
                   ByVal receive As Boolean,
