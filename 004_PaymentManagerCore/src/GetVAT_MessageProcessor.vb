@@ -115,14 +115,14 @@ Public Class GetVat_MessageProcessor
     ''' Create pos client to send to pos
     ''' </summary>
     Private Function CreatePosClient(ByVal client As IClient) As IClient
-        ' create pos client from terminal socket client and as per type
+        ' create pos client from the till's socket client and as per type
         Dim posClient As IClient
-        ' A socket sender must implement ITerminalSocketClient or CType throws. Its POS address
-        ' and incoming port are reused with the VAT port from settings. Other senders are reused
-        ' only if they are text clients; otherwise Nothing is returned.
+        ' A socket sender is the till that lodged the payment. Its address and incoming port are
+        ' reused with the VAT port from settings. Other senders are reused only if they are text
+        ' clients; otherwise Nothing is returned.
         If client.ClientType = ClientType.Socket Then
-            Dim terminalSocketClient As ITerminalSocketClient = CType(client, ITerminalSocketClient)
-            posClient = New PosSocketClient(terminalSocketClient.DefaultPosIPAddress, terminalSocketClient.IncomingPortNumber, mSettings.VATSettings.PortNumber, mLogger)
+            Dim posSocketClient As ISocketClient = CType(client, ISocketClient)
+            posClient = New PosSocketClient(posSocketClient.IPAddress, posSocketClient.IncomingPortNumber, mSettings.VATSettings.PortNumber, mLogger)
 
         Else
             Dim posTextClient As ITextClient = TryCast(client, ITextClient)

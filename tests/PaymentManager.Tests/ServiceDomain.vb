@@ -95,6 +95,8 @@ Public NotInheritable Class Device
     Private mListener As TcpListener
     Private mReceived As New StringBuilder()
     Public Property Reply As String
+    ''' <summary>A till's port takes no ACK: a one-byte read is a disconnection to it.</summary>
+    Public Property Acknowledge As Boolean = True
 
     Public Sub New(ipAddress As String, Optional port As Integer = 25000)
         mListener = New TcpListener(Net.IPAddress.Parse(ipAddress), port)
@@ -127,7 +129,7 @@ Public NotInheritable Class Device
                     SyncLock mReceived
                         mReceived.Append(Encoding.Default.GetString(buffer, 0, length).Replace(ChrW(0), ""))
                     End SyncLock
-                    stream.Write({6}, 0, 1)
+                    If Acknowledge Then stream.Write({6}, 0, 1)
                     If Reply IsNot Nothing Then
                         Thread.Sleep(200)
                         Dim data = Encoding.Default.GetBytes(Reply)
