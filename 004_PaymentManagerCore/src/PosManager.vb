@@ -58,6 +58,11 @@ Public Class PosManager : Implements IPOSManager
         mLogger.WriteLog("Started the pos manager successfully", 0, LogLevelType.Debug)
     End Sub
     Public Sub StopManager() Implements IPOSManager.StopManager
+        ' The text servers of the text tills, and of a text close-bill or waiter till, stop with
+        ' the manager, so none keeps watching the folder beside the next start's.
+        For Each textDevice As TextPOS In mListOfPos.Concat({mPaymentManager.CLOSE_BILL_POS, mPaymentManager.WAITER_VALIDATION_POS}).OfType(Of TextPOS)()
+            textDevice.StopTextServer()
+        Next
         Try
             ' Only socket terminals hold a connection to drop. A failure on one terminal ends the
             ' loop, and the status is still set to Stopped.

@@ -122,6 +122,12 @@ Public Class TextPOS
         Return result
     End Function
 
+    Public Sub StopTextServer()
+        If mTextServer IsNot Nothing Then
+            mTextServer.StopServer()
+        End If
+    End Sub
+
     Public Overrides Function Equals(ByVal obj As Object) As Boolean
         Dim otherPOS As TextPOS = TryCast(obj, TextPOS)
         If otherPOS IsNot Nothing Then

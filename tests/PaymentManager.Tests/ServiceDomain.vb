@@ -179,13 +179,22 @@ Public NotInheritable Class Device
         Return replies.ToArray()
     End Function
 
+    ''' <summary>A text till's request: a file in the watched folder.</summary>
+    Public Shared Sub Drop(fileName As String, message As String)
+        File.WriteAllText(Path.Combine(ServiceDomain.TextFolder, fileName & ".tmp"), message)
+        File.Move(Path.Combine(ServiceDomain.TextFolder, fileName & ".tmp"), Path.Combine(ServiceDomain.TextFolder, fileName))
+    End Sub
+
+    ''' <summary>Reads and removes the first file matching the pattern, or Nothing when none came in time.</summary>
     Public Shared Function WaitForFile(pattern As String, Optional seconds As Integer = 20) As String
         Dim until = Date.Now.AddSeconds(seconds)
         Do
             Dim found = Directory.GetFiles(ServiceDomain.TextFolder, pattern)
             If found.Length > 0 Then
                 Thread.Sleep(300)
-                Return File.ReadAllText(found(0))
+                Dim text = File.ReadAllText(found(0))
+                File.Delete(found(0))
+                Return text
             End If
             If Date.Now > until Then Return Nothing
             Thread.Sleep(200)
