@@ -128,23 +128,22 @@ Public Class FileWriter
     Private Sub LoadSettings()
         Try
             Dim config As Configuration = ConfigurationManager.OpenExeConfiguration(ConfigurationUserLevel.None)
-            ' When the section cannot be read as FileSettings, a new FileSettings is used without
-            ' the path and name fallbacks below.
+            ' When the section cannot be read as FileSettings, a new FileSettings is used, with
+            ' the same path and name fallbacks below.
             Dim settings As FileSettings = TryCast(config.SectionGroups("LogWriterConfig").Sections("FileSettings"), FileSettings)
             If settings Is Nothing Then
-                _mSettings = New FileSettings()
-            Else
-                _mSettings = settings
-                If settings.FilePath Is Nothing Or settings.FilePath = "" Then
-                    ' An empty path falls back to a "Logs" folder next to this assembly.
-                    Dim filePath = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)
-                    _mSettings.FilePath = Path.Combine(filePath, "Logs")
-                End If
-                If settings.FileName Is Nothing Or settings.FileName = "" Then
-                    ' An empty file name falls back to the entry assembly's name.
-                    Dim fileName = Assembly.GetEntryAssembly().GetName().Name
-                    _mSettings.FileName = fileName
-                End If
+                settings = New FileSettings()
+            End If
+            _mSettings = settings
+            If settings.FilePath Is Nothing Or settings.FilePath = "" Then
+                ' An empty path falls back to a "Logs" folder next to this assembly.
+                Dim filePath = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)
+                _mSettings.FilePath = Path.Combine(filePath, "Logs")
+            End If
+            If settings.FileName Is Nothing Or settings.FileName = "" Then
+                ' An empty file name falls back to the entry assembly's name.
+                Dim fileName = Assembly.GetEntryAssembly().GetName().Name
+                _mSettings.FileName = fileName
             End If
 
         Catch ex As Exception

@@ -144,6 +144,13 @@ Public Class SocketClient
     End Sub
 
     Public Property Settings() As SocketSettings
+        Get
+            Return mSettings
+        End Get
+        Set(ByVal value As SocketSettings)
+            mSettings = value
+        End Set
+    End Property
 
     Private Sub SetStream()
         Try

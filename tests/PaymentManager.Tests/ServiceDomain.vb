@@ -59,22 +59,35 @@ Public NotInheritable Class ServiceDomain
         If Not keepPayments Then File.Delete(TempFile)
         Directory.CreateDirectory(TextFolder)
         For Each f In Directory.GetFiles(TextFolder) : File.Delete(f) : Next
-        Dim folder = Path.GetDirectoryName(GetType(ServiceDomain).Assembly.Location)
-        Dim config = File.ReadAllText(Path.Combine(folder, "service.config"))
+        Dim config = ServiceConfig()
         If edit IsNot Nothing Then config = edit(config)
-        Dim configFile = Path.Combine(Path.GetTempPath(), "PaymentManagerTests.config")
-        File.WriteAllText(configFile, config)
-
-        Dim setup As New AppDomainSetup()
-        setup.ApplicationBase = folder
-        setup.ConfigurationFile = configFile
-        mDomain = AppDomain.CreateDomain("PaymentManagerService", Nothing, setup)
-        ' The service's Main makes its exe the entry assembly that LogManager reads; outside
-        ' mono-service its ServiceBase.Run returns without starting anything.
-        mDomain.ExecuteAssembly(Path.Combine(folder, "PaymentManagerService.exe"))
+        mDomain = CreateDomain(config)
         Runner = CType(mDomain.CreateInstanceAndUnwrap(GetType(ServiceRunner).Assembly.FullName, GetType(ServiceRunner).FullName), ServiceRunner)
         Runner.Start()
     End Sub
+
+    Friend Shared ReadOnly Folder As String = Path.GetDirectoryName(GetType(ServiceDomain).Assembly.Location)
+
+    ''' <summary>The shipped configuration (the service's App.config).</summary>
+    Friend Shared Function ServiceConfig() As String
+        Return File.ReadAllText(Path.Combine(Folder, "service.config"))
+    End Function
+
+    ''' <summary>
+    ''' A domain with the given configuration. The service's Main makes its exe the entry assembly
+    ''' that LogManager reads; outside mono-service its ServiceBase.Run returns without starting
+    ''' anything.
+    ''' </summary>
+    Friend Shared Function CreateDomain(config As String) As AppDomain
+        Dim configFile = Path.Combine(Path.GetTempPath(), "PaymentManagerTests.config")
+        File.WriteAllText(configFile, config)
+        Dim setup As New AppDomainSetup()
+        setup.ApplicationBase = Folder
+        setup.ConfigurationFile = configFile
+        Dim domain = AppDomain.CreateDomain("PaymentManagerService", Nothing, setup)
+        domain.ExecuteAssembly(Path.Combine(Folder, "PaymentManagerService.exe"))
+        Return domain
+    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Try
