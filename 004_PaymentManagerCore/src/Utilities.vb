@@ -69,7 +69,16 @@ Public NotInheritable Class Utilities
         Dim itemType As Type = If(serializedType.IsGenericType, serializedType.GetGenericArguments()(0), serializedType)
         Dim extraTypes = itemType.Assembly.GetTypes().Where(Function(t) itemType.IsAssignableFrom(t) AndAlso t IsNot itemType AndAlso Not t.IsAbstract AndAlso Not t.IsInterface).ToArray()
         Dim ignoredMembers As New XmlAttributeOverrides()
-        For Each t In extraTypes.Concat({serializedType, itemType}).Distinct()
+        ' Base classes too, so a single SocketPOS or TextPOS leaves out what it inherits from Pos.
+        Dim typesAndBases As New List(Of Type)
+        For Each t In extraTypes.Concat({serializedType, itemType})
+            Dim baseType As Type = t
+            Do While baseType IsNot Nothing AndAlso baseType IsNot GetType(Object)
+                typesAndBases.Add(baseType)
+                baseType = baseType.BaseType
+            Loop
+        Next
+        For Each t In typesAndBases.Distinct()
             For Each p In t.GetProperties(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.DeclaredOnly)
                 Dim memberType As Type = If(p.PropertyType.IsGenericType, p.PropertyType.GetGenericArguments()(0), p.PropertyType)
                 If memberType.IsInterface OrElse GetType(System.Configuration.ConfigurationElement).IsAssignableFrom(memberType) Then

@@ -21,9 +21,9 @@ Public Class MainForm
     Private mPosPanel As ucPosPanel
     Private mPaymentPanel As ucPaymentsPanel
     Private mTerminalPanel As ucTerminalPanel
-    Private mSocketServer As SocketServer
-    Private mLogger As New Logger
-    Private mClient As SocketClient
+    Private mSocketServer As PaymentManagerCore.SocketServer
+    Private mLogger As New Logger(New LogManager(), "Monitor")
+    Private mClient As PaymentManagerCore.SocketClient
 
     Public Sub New()
         InitializeComponent()
@@ -45,7 +45,7 @@ Public Class MainForm
         Try
             mGUIController = New GUIController
 
-            mSocketServer = New SocketServer(29050, New Logger)
+            mSocketServer = New PaymentManagerCore.SocketServer(29050, mLogger)
             AddHandler mSocketServer.ClientConnected, AddressOf ClientConnectedEventHandler
             mSocketServer.StartServer()
 
@@ -152,7 +152,7 @@ Public Class MainForm
         End If
     End Sub
 
-    Private Sub ClientDisconnectedEventHandler(ByVal sender As Object, ByVal e As ClientDisconnectedEventArgs)
+    Private Sub ClientDisconnectedEventHandler(ByVal sender As Object, ByVal e As PaymentManagerContracts.ClientDisconnectedEventArgs)
         RemoveHandler mClient.MessageReceived, AddressOf MessageReceivedEventHandler
     End Sub
 

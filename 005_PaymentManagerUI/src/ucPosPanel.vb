@@ -46,7 +46,7 @@ Public Class ucPosPanel
 
     End Sub
 
-    Public Sub UpdatePosStatus(ByVal posId As Decimal, ByVal status As POSStatus, ByVal animate As Boolean)
+    Public Sub UpdatePosStatus(ByVal posId As Decimal, ByVal status As POSStatus, Optional ByVal animate As Boolean = False)
 
         For Each oControl As Control In Me.PosListPanel.Controls
 

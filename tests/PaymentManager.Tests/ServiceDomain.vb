@@ -15,10 +15,11 @@ Public Class ServiceRunner
 
     Private mProcessor As Processor
     Private mApi As ClientService
+    Private mHost As ServiceModel.ServiceHost
 
     Public Property ShutdownRaised As Boolean
 
-    Public Sub Start()
+    Public Sub Start(host As Boolean)
         mProcessor = New Processor
         AddHandler mProcessor.Shutdown, Sub()
                                             ShutdownRaised = True
@@ -27,6 +28,10 @@ Public Class ServiceRunner
         mProcessor.Start()
         mApi = New ClientService
         mApi.UserInterfaceManager = mProcessor.UIClient
+        If host Then
+            mHost = New ServiceModel.ServiceHost(mApi, New Uri("http://localhost:29001/PaymentManagerAPI/"))
+            mHost.Open()
+        End If
         Thread.Sleep(500)
     End Sub
 
@@ -35,6 +40,7 @@ Public Class ServiceRunner
     End Function
 
     Public Sub [Stop]()
+        If mHost IsNot Nothing Then mHost.Close()
         mProcessor.Stop(True)
     End Sub
 
@@ -53,9 +59,10 @@ Public NotInheritable Class ServiceDomain
     Public Shared ReadOnly TempFile As String = Path.Combine(Path.GetTempPath(), "PaymentManager.temp")
 
     Private mDomain As AppDomain
+    Private mHosted As Boolean
     Public ReadOnly Runner As ServiceRunner
 
-    Public Sub New(Optional edit As Func(Of String, String) = Nothing, Optional keepPayments As Boolean = False)
+    Public Sub New(Optional edit As Func(Of String, String) = Nothing, Optional keepPayments As Boolean = False, Optional host As Boolean = False)
         If Not keepPayments Then File.Delete(TempFile)
         Directory.CreateDirectory(TextFolder)
         For Each f In Directory.GetFiles(TextFolder) : File.Delete(f) : Next
@@ -63,7 +70,8 @@ Public NotInheritable Class ServiceDomain
         If edit IsNot Nothing Then config = edit(config)
         mDomain = CreateDomain(config)
         Runner = CType(mDomain.CreateInstanceAndUnwrap(GetType(ServiceRunner).Assembly.FullName, GetType(ServiceRunner).FullName), ServiceRunner)
-        Runner.Start()
+        Runner.Start(host)
+        mHosted = host
     End Sub
 
     Friend Shared ReadOnly Folder As String = Path.GetDirectoryName(GetType(ServiceDomain).Assembly.Location)
@@ -94,7 +102,8 @@ Public NotInheritable Class ServiceDomain
             Runner.Stop()
         Catch
         End Try
-        AppDomain.Unload(mDomain)
+        ' Mono aborts when a domain that hosted the WCF API is unloaded; a stopped one stays.
+        If Not mHosted Then AppDomain.Unload(mDomain)
     End Sub
 End Class
 
