@@ -82,6 +82,17 @@ Public Class TerminalTests
     End Sub
 
     <Fact>
+    Public Sub PrintBillSendsThePrintText()
+        Using service As New ServiceDomain(), terminalDevice As New Device(Terminal)
+            Lodge("TABLE 1")
+            Device.Send(Terminal, "PRINTBILL,100,12,1")
+            Dim received = terminalDevice.WaitFor("DONE")
+            Assert.StartsWith("P" & vbCrLf & "PRINT TEXT", received)
+            Assert.DoesNotContain("B,1,", received)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub GetPrintBillSendsThePrintTextAndTheBRecord()
         Using service As New ServiceDomain(), terminalDevice As New Device(Terminal)
             Lodge("TABLE 1")
