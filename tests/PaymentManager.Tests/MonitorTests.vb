@@ -1,4 +1,3 @@
-Imports System.ServiceModel
 Imports PaymentManagerAPIWrapper
 Imports PaymentManagerContracts
 Imports PaymentManagerCore
