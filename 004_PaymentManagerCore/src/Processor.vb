@@ -178,6 +178,7 @@ Public Class Processor
                 mNewClient = New TerminalSocketClient(e.Socket, mLogger)
                 mTerminalManager.StartTerminalCommunication(DirectCast(mNewClient, ITerminalSocketClient))
             End If
+            DirectCast(mNewClient, SocketClient).StartReceiving()
         Catch ex As Exception
             Throw
         End Try

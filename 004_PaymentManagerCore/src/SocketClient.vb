@@ -115,12 +115,17 @@ Public MustInherit Class SocketClient
             End If
 
         End If
-        ' Receiving starts inside the constructor, and StartReceive re-arms itself after each
-        ' read.
+    End Sub
+#End Region
+
+    ''' <summary>
+    ''' Starts receiving on an accepted socket, once its handlers are attached. StartReceive
+    ''' re-arms itself after each read.
+    ''' </summary>
+    Public Sub StartReceiving()
         mSocket.BeginReceive(mBuffer, 0, 4096, SocketFlags.None, _
                                      New AsyncCallback(AddressOf StartReceive), Nothing)
     End Sub
-#End Region
 
 
     ''' <summary>

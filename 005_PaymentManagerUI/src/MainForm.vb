@@ -137,6 +137,7 @@ Public Class MainForm
         mClient = New GUIClient(e.Socket, 29050, mLogger)
         AddHandler mClient.ClientDisconnected, AddressOf ClientDisconnectedEventHandler
         AddHandler mClient.MessageReceived, AddressOf MessageReceivedEventHandler
+        mClient.StartReceiving()
     End Sub
 
     Private Sub MessageReceivedEventHandler(ByVal sender As Object, ByVal e As MessageReceivedEventArgs)

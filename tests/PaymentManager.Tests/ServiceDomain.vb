@@ -186,7 +186,6 @@ Public NotInheritable Class Device
             socket.Bind(New IPEndPoint(IPAddress.Parse(fromAddress), 0))
             socket.Connect(New IPEndPoint(IPAddress.Loopback, 29100))
             socket.ReceiveTimeout = timeout
-            Thread.Sleep(300)
             For Each message In messages
                 socket.Send(Encoding.Default.GetBytes(message))
                 Dim buffer(8191) As Byte
