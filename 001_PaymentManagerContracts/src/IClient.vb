@@ -6,12 +6,6 @@ Public Enum ClientType
     Text
     Terminal
     GUI
-    POSSocket = Socket
-    ClientTypePosSocket = Socket
-    Pos = Socket
-    TerminalSocket = Terminal
-    ClientTypeTerminal = Terminal
-    ClientTypeGUI = GUI
 End Enum
 
 ''' <summary>

@@ -51,24 +51,6 @@ Public Enum MessageType
 
     LOGOFF
 
-    ''' <summary>
-    ''' Names the code uses for the tokens above.
-    ''' </summary>
-    Bill_Payment_Request = B
-    [Operator] = B
-    Authorization_Request = T
-    Manager = T
-    PaymentResponse = P
-    BulkPaymentResponse = S
-    PEDCancel = O
-    OverridePINPed = L2
-    AdjustPINPed = REQINFO
-    UnknowPIN = UPDAPP
-    UPDATE = UPDAPP
-    StopMessage = SHUTDOWN
-    GetBillList = BILLLIST
-    POSWaiterId = WAITER
-
 End Enum
 
 '''<summary>
@@ -103,16 +85,6 @@ Public Enum MessageStatus
     ''' Represents a status of a message that has been cancelled.
     ''' </summary>
     CANCELLED
-
-    Ready = RECEIVED
-    Incomplete = RECEIVED
-    Processing = VALIDATED
-    InProgress = VALIDATED
-    Referral = INTERMEDIATE_RESPONSE
-    Processed = COMPLETED
-    Complete = COMPLETED
-    Failed = CANCELLED
-    ABANDONED = CANCELLED
 
 End Enum
 

@@ -17,27 +17,7 @@ Public Enum POSStatus
 
     DISCONNECTED
 
-    Initialising
-
-    Ready = CONNECTED
-
-    ReadyToWork = CONNECTED
-
-    POS_Available = CONNECTED
-
-    Processing = BUSY
-
-    Offline = DISCONNECTED
-
-    POS_Offline = DISCONNECTED
-
-    ShuttingDown = SHUTDOWN
-
-    POS_Error = SHUTDOWN
-
-    ConnectingManager = Initialising
-
-    POS_Connecting = Initialising
+    ConnectingManager
 
 End Enum
 

@@ -20,19 +20,6 @@ Public Enum TerminalStatus
 
     SHUTDOWN
 
-
-    Idle = CONNECTED
-
-    Busy = PROCESSING
-
-    DataSent = PROCESSING
-
-    PAYMENT = PROCESSING
-
-    Removed = DISCONNECTED
-
-    Disconnecting = SHUTDOWN
-
 End Enum
 
 '''<summary>
@@ -59,19 +46,6 @@ Public Enum TerminalOperation
     RESULT
 
     WAITERVALIDATION
-
-
-    Default_Idle = UNKNOWN
-
-    FetchPayments = BILLLIST
-
-    Bill = GETBILL
-
-    CLOSE = CLOSEBILL
-
-    VAT = GETVAT
-
-    Waiter = WAITERVALIDATION
 
 End Enum
 

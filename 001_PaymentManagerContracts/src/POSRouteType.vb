@@ -5,8 +5,4 @@ Public Enum POSRouteType
     ''' </summary>
     SOCKET
     TEXT
-    SocketPOS = SOCKET
-    IP = SOCKET
-    TextPOS = TEXT
-    TextFile = TEXT
 End Enum

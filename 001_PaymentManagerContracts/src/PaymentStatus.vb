@@ -25,19 +25,4 @@ Public Enum PaymentStatus
 
     OUTSTANDING_ON_AO
 
-
-    OUTSTANDING = WAITING
-
-    Idle = WAITING
-
-    Pending_Authorization = WAITING
-
-    Processing = TO_BE_SENT
-
-    COMPLETED = PROCESSED
-
-    PARTLY_PAID = PART_PAID
-
-    Deleted = CANCELLED
-
 End Enum

@@ -49,18 +49,18 @@ Public Class B_MessageProcessor
     End Sub
 
     Private Sub SetTerminalIPAddress()
-        If mMessage.MessageType = MessageType.Authorization_Request Then
+        If mMessage.MessageType = MessageType.T Then
             If mMessage.Payment.TerminalIP = "" Then
                 mMessage.Payment.TerminalIP = mPOS.PEDIPAddress
             End If
-            mMessage.Payment.Status = PaymentStatus.Pending_Authorization
+            mMessage.Payment.Status = PaymentStatus.WAITING
         End If
     End Sub
 
     Private Sub CreatePayment()
         Dim paymentMessage As IPaymentMessage = New PaymentMessage(mMessage.Request, mMessage.Sender, mMessage.Receiver)
         mMessage.Payment = mPaymentManager.CreatePayment(paymentMessage)
-        mMessage.Status = MessageStatus.Processing
+        mMessage.Status = MessageStatus.VALIDATED
         SetTerminalIPAddress()
         Dim paymentId As Decimal = mPaymentManager.AddPayment(mMessage.Payment, True)
         SetResponse(paymentId)
@@ -89,7 +89,7 @@ Public Class B_MessageProcessor
                     Else
                         mMessage.Response = String.Empty
                     End If
-                    mMessage.Status = MessageStatus.Processed
+                    mMessage.Status = MessageStatus.COMPLETED
                     Exit Select
             End Select
         End With
@@ -97,11 +97,11 @@ Public Class B_MessageProcessor
     End Sub
     Private Sub ProcessTMessage()
         'Process T (B) Message, this involves sending to terminal or? if its a digital or POS payment
-        If mMessage.MessageType = MessageType.Authorization_Request Or mMessage.Payment.TerminalIP <> "" Then
+        If mMessage.MessageType = MessageType.T Or mMessage.Payment.TerminalIP <> "" Then
             mLogger.WriteLog("Sending payment : " & mMessage.Payment.Reference & " to terminal : " & mMessage.Payment.TerminalIP, 0, LogLevelType.Info)
             mTerminalManager.ListOfPaymentsToSend.Add(mMessage.Payment)
         End If
-        If mMessage.MessageType = MessageType.Bill_Payment_Request And mMessage.Payment.TerminalIP <> "" Then
+        If mMessage.MessageType = MessageType.B And mMessage.Payment.TerminalIP <> "" Then
 
             Dim ts As TerminalSocketClient
             ts = New TerminalSocketClient(mMessage.Payment.TerminalIP, 25000, mLogger)

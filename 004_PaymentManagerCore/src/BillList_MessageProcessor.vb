@@ -67,9 +67,9 @@ Public Class BillList_MessageProcessor
 
     End Sub
     Private Sub SetTerminalUIProperties()
-        mTerminal.Operation = TerminalOperation.BILL
+        mTerminal.Operation = TerminalOperation.GETBILL
         mTerminal.PaymentReference = mReference
-        mTerminal.Status = TerminalStatus.PAYMENT
+        mTerminal.Status = TerminalStatus.PROCESSING
     End Sub
 
     Private Function GetPayments() As Collections.ObjectModel.Collection(Of IPayment)

@@ -151,10 +151,10 @@ Public Class CloseBill_MessageProcessor
     End Sub
 
     Private Sub SetTerminalUIProperties()
-        mTerminal.Operation = TerminalOperation.CLOSE
+        mTerminal.Operation = TerminalOperation.CLOSEBILL
         mTerminal.PaymentReference = mReference
         mTerminal.EmployeeId = mWaiterID
-        mTerminal.Status = TerminalStatus.PAYMENT
+        mTerminal.Status = TerminalStatus.PROCESSING
     End Sub
 
 

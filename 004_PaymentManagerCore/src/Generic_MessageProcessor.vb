@@ -45,7 +45,7 @@ Public Class Generic_MessageProcessor
                 mErrorMessage = "-77,1,,,,,,,,,,,,,,,LOGOFF UNSUCCESSFUL,,,"
             Case MessageType.REQINFO
                 mErrorMessage = "-77,1,,,,,,,,,,,,,,,REQINFO UNSUCCESSFUL,,,"
-            Case MessageType.UPDATE
+            Case MessageType.UPDAPP
                 mErrorMessage = "-77,1,,,,,,,,,,,,,,,UPDATE UNSUCCESSFUL,,,"
         End Select
     End Sub

@@ -92,7 +92,7 @@ Public Class GetBill_MessageProcessor
 
         Else
             '----Remove the terminal from the TerminalList----
-            mTerminal.Status = TerminalStatus.Removed
+            mTerminal.Status = TerminalStatus.DISCONNECTED
         End If
 
     End Sub
@@ -144,10 +144,10 @@ Public Class GetBill_MessageProcessor
 #Region " End GETBILL Message Processing Support Procedures "
 
     Private Sub SetTerminalUIProperties(ByVal reference As String, ByVal waiterId As String)
-        mTerminal.Operation = TerminalOperation.Bill
+        mTerminal.Operation = TerminalOperation.GETBILL
         mTerminal.PaymentReference = reference
         mTerminal.EmployeeId = waiterId
-        mTerminal.Status = TerminalStatus.DataSent
+        mTerminal.Status = TerminalStatus.PROCESSING
 
     End Sub
 

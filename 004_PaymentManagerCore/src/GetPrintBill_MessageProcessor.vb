@@ -69,14 +69,14 @@ Public Class GetPrintBill_MessageProcessor
             PrintBill(bRecord)
 
             ' Land back to GETBILL message processing cycle
-            SetTerminalUIProperties(TerminalOperation.Bill, payment.Reference)
-            ' The terminal already shows operation Bill with status DataSent before the bill send
+            SetTerminalUIProperties(TerminalOperation.GETBILL, payment.Reference)
+            ' The terminal already shows operation GETBILL with status PROCESSING before the bill send
             ' is tried, and keeps that even when all attempts fail.
             GetBill(bRecord)
 
         Else
             '----Remove the terminal from the TerminalList----
-            mTerminal.Status = TerminalStatus.Removed
+            mTerminal.Status = TerminalStatus.DISCONNECTED
         End If
 
     End Sub
@@ -174,7 +174,7 @@ Public Class GetPrintBill_MessageProcessor
         ' the terminal.
         mTerminal.TerminalNumber = mTerminalNumber
         mTerminal.EmployeeId = mWaiterID
-        mTerminal.Status = TerminalStatus.DataSent
+        mTerminal.Status = TerminalStatus.PROCESSING
 
     End Sub
 

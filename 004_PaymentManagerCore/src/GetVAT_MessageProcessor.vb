@@ -153,10 +153,10 @@ Public Class GetVat_MessageProcessor
 
 
     Private Sub SetTerminalUIProperties(ByVal reference As String)
-        mTerminal.Operation = TerminalOperation.VAT
+        mTerminal.Operation = TerminalOperation.GETVAT
         mTerminal.PaymentReference = reference
         mTerminal.EmployeeId = mWaiterID
-        mTerminal.Status = TerminalStatus.DataSent
+        mTerminal.Status = TerminalStatus.PROCESSING
     End Sub
 
 End Class

@@ -37,8 +37,8 @@ Public MustInherit Class POSChannel
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub ProcessMessage(ByVal message As IMessage) Implements IPOSChannel.ProcessMessage
-        If mPOS.Status = POSStatus.Ready Then
-            mPOS.Status = POSStatus.Processing
+        If mPOS.Status = POSStatus.CONNECTED Then
+            mPOS.Status = POSStatus.BUSY
 
             mMessage = message
 
@@ -73,21 +73,21 @@ Public MustInherit Class POSChannel
         Try
             ' using message type to decide which message processor
             Select Case mMessage.MessageType
-                Case MessageType.Operator, _
-                         MessageType.Manager
+                Case MessageType.B, _
+                         MessageType.T
                     mMessage.MessageProcessor = New B_MessageProcessor(mMessage, mPOS, mPaymentManager, mTerminalManager, mLogger)
 
-                Case MessageType.PaymentResponse, _
-                     MessageType.BulkPaymentResponse
+                Case MessageType.P, _
+                     MessageType.S
                     mMessage.MessageProcessor = New P_MessageProcessor(mMessage, mPOS, mTerminalManager, mPOS.PEDIPAddress)
 
-                Case MessageType.PEDCancel, _
-                    MessageType.OverridePINPed, _
-                    MessageType.AdjustPINPed, _
-                    MessageType.UnknowPIN
+                Case MessageType.O, _
+                    MessageType.L2, _
+                    MessageType.REQINFO, _
+                    MessageType.UPDAPP
                     mMessage.MessageProcessor = New Generic_MessageProcessor(mMessage, mTerminalManager, mPOS.PEDIPAddress)
 
-                Case MessageType.StopMessage
+                Case MessageType.SHUTDOWN
                     Dim senderClient As SocketClient = TryCast(mMessage.Sender, SocketClient)
                     If senderClient IsNot Nothing Then
                         senderClient.Disconnect()
@@ -101,7 +101,7 @@ Public MustInherit Class POSChannel
                     mMessage.MessageProcessor = New CancelBill_MessageProcessor(mMessage, mPaymentManager)
 
                 ' only applicable to socket pos
-                Case MessageType.POSWaiterId
+                Case MessageType.WAITER
                     mMessage.MessageProcessor = New POS_Waiter_MessageProcessor(mPOS, mMessage, mTerminalManager)
                 Case Else
                     Throw New ValidationException("-98,1,,,,,,,,,,,,,,,,UNKNOWN MESSAGE,,,")
@@ -122,13 +122,13 @@ Public MustInherit Class POSChannel
         If mMessage.Response IsNot Nothing AndAlso mMessage.Response IsNot String.Empty Then
             mMessage.Receiver = mMessage.Sender
             SendMessage(mMessage)
-            If mMessage.Status <> MessageStatus.Referral Then
-                mMessage.Status = MessageStatus.Complete
+            If mMessage.Status <> MessageStatus.INTERMEDIATE_RESPONSE Then
+                mMessage.Status = MessageStatus.COMPLETED
             End If
         End If
 
         mMessage = Nothing
-        mPOS.Status = POSStatus.Ready
+        mPOS.Status = POSStatus.CONNECTED
     End Sub
 
     ''' <summary>

@@ -70,7 +70,7 @@ Public Class P_MessageProcessor
         End If
 
         mMessageToSend = String.Empty
-        ' Fields from index 2 onwards are rejoined with commas. For example, "UPDATE,<ip>,A,B"
+        ' Fields from index 2 onwards are rejoined with commas. For example, "UPDAPP,<ip>,A,B"
         ' gives "A,B" followed by CRLF.
         For mLoops = 2 To mMessage.RequestContents.GetUpperBound(0)
             mMessageToSend = mMessageToSend & mMessage.RequestContents(mLoops) & ","

@@ -160,7 +160,7 @@ Public Class PaymentManager
                     End If
                     .PrintText = commandContent(24).Trim
                     .Reference = commandContent(22).Trim
-                    .Status = PaymentStatus.OUTSTANDING
+                    .Status = PaymentStatus.WAITING
                     .TerminalIP = commandContent(23).Trim
                     .TransactionType = commandContent(2).Trim
                     If commandContent.Length > 26 Then
@@ -239,7 +239,7 @@ Public Class PaymentManager
                 'check for a valid payment
                 If payment.Id = paymentId Then
                     'check if we can cancel the payment as it is in progress
-                    If payment.Status = PaymentStatus.LOCKED Or payment.Status = PaymentStatus.COMPLETED Then
+                    If payment.Status = PaymentStatus.LOCKED Or payment.Status = PaymentStatus.PROCESSED Then
                         Me.mLogger.WriteLog("Payment id " & payment.Id & " cannot be cancelled since payment status : " & payment.Status.ToString(), 0, LogLevelType.Info)
                         Return False
                     End If
@@ -259,7 +259,7 @@ Public Class PaymentManager
     ''' <remarks></remarks>
     Public Function CancelPayment(ByVal sender As ISocketClient) As String Implements IPaymentManager.CancelPayment
         ' The return value is an empty string when the payment was cancelled. It is the LockedBy
-        ' value when the payment is LOCKED or COMPLETED, and "NOT FOUND" when the sender has no
+        ' value when the payment is LOCKED or PROCESSED, and "NOT FOUND" when the sender has no
         ' payment.
         If sender.ClientType = ClientType.SOCKET Then
             Return CancelPaymentFromSocketClient(sender)
@@ -276,7 +276,7 @@ Public Class PaymentManager
                     Dim client As ISocketClient = TryCast(payment.Message.Sender, ISocketClient)
                     If client.IPAddress = sender.IPAddress AndAlso client.IncomingPortNumber = sender.IncomingPortNumber Then
                         'check if we can cancel the payment as it is in progress
-                        If payment.Status = PaymentStatus.LOCKED Or payment.Status = PaymentStatus.COMPLETED Then
+                        If payment.Status = PaymentStatus.LOCKED Or payment.Status = PaymentStatus.PROCESSED Then
                             Me.mLogger.WriteLog("Payment id " & payment.Id & " cannot be cancelled since payment status : " & payment.Status.ToString(), 0, LogLevelType.Info)
                             Return payment.LockedBy
                         End If
@@ -298,7 +298,7 @@ Public Class PaymentManager
                     Dim client As ITextClient = TryCast(payment.Message.Sender, ITextClient)
                     If client.InputFileName = sender.InputFileName Then
                         'check if we can cancel the payment as it is in progress
-                        If payment.Status = PaymentStatus.LOCKED Or payment.Status = PaymentStatus.COMPLETED Then
+                        If payment.Status = PaymentStatus.LOCKED Or payment.Status = PaymentStatus.PROCESSED Then
                             Me.mLogger.WriteLog("Payment id " & payment.Id & " cannot be cancelled since payment status : " & payment.Status.ToString(), 0, LogLevelType.Info)
                             Return payment.LockedBy
                         End If
@@ -366,21 +366,21 @@ Public Class PaymentManager
         If payment IsNot Nothing Then
             payment.OutstandingBalance = outstandingBalance
             ' A balance equal to the full amount and above zero means nothing was paid, so the
-            ' payment goes back to OUTSTANDING and is unlocked. For an amount of 50.00, a balance
-            ' of 50.00 gives OUTSTANDING, 20.00 gives PARTLY_PAID, and 0.00 or a negative balance
-            ' gives COMPLETED. A balance enquiry has amount 0 and balance 0, so it becomes
-            ' COMPLETED.
+            ' payment goes back to WAITING and is unlocked. For an amount of 50.00, a balance
+            ' of 50.00 gives WAITING, 20.00 gives PART_PAID, and 0.00 or a negative balance
+            ' gives PROCESSED. A balance enquiry has amount 0 and balance 0, so it becomes
+            ' PROCESSED.
             If payment.Amount = outstandingBalance AndAlso payment.OutstandingBalance <> 0.0 Then
                 Me.mLogger.WriteLog("Payment id " & payment.Id & " has been cancelled by the terminal", 0, LogLevelType.Info)
-                payment.Status = PaymentStatus.OUTSTANDING
+                payment.Status = PaymentStatus.WAITING
                 payment.LockedBy = ""
                 payment.LockedDateTime = Date.MinValue
             ElseIf payment.OutstandingBalance > 0.0 Then
                 Me.mLogger.WriteLog("Payment id " & payment.Id & " has been partially completed", 0, LogLevelType.Info)
-                payment.Status = PaymentStatus.PARTLY_PAID
+                payment.Status = PaymentStatus.PART_PAID
             Else
                 Me.mLogger.WriteLog("Payment id " & payment.Id & " has been completed", 0, LogLevelType.Info)
-                payment.Status = PaymentStatus.COMPLETED
+                payment.Status = PaymentStatus.PROCESSED
             End If
             Return True
         End If
@@ -394,9 +394,9 @@ Public Class PaymentManager
     ''' <remarks></remarks>
     Public Function GetBRecordById(ByVal id As Decimal, ByVal waiterId As String) As String Implements IPaymentManager.GetBRecordById
         For Each payment As IPayment In mPayments
-            ' The B record is given only for OUTSTANDING, APPROVED, PARTLY_PAID and
+            ' The B record is given only for WAITING, APPROVED, PART_PAID and
             ' OUTSTANDING_ON_AO payments. Any other status, or an unknown id, returns Nothing.
-            If payment.Id = id AndAlso (payment.Status = PaymentStatus.OUTSTANDING Or payment.Status = PaymentStatus.APPROVED Or payment.Status = PaymentStatus.PARTLY_PAID Or payment.Status = PaymentStatus.OUTSTANDING_ON_AO) Then
+            If payment.Id = id AndAlso (payment.Status = PaymentStatus.WAITING Or payment.Status = PaymentStatus.APPROVED Or payment.Status = PaymentStatus.PART_PAID Or payment.Status = PaymentStatus.OUTSTANDING_ON_AO) Then
                 Return GenerateBRecord(payment, waiterId)
             End If
         Next
@@ -412,7 +412,7 @@ Public Class PaymentManager
         For Each payment As IPayment In mPayments
             ' The original request text is returned unchanged, under the same status rule as
             ' GetBRecordById.
-            If payment.Id = id AndAlso (payment.Status = PaymentStatus.OUTSTANDING Or payment.Status = PaymentStatus.APPROVED Or payment.Status = PaymentStatus.PARTLY_PAID Or payment.Status = PaymentStatus.OUTSTANDING_ON_AO) Then
+            If payment.Id = id AndAlso (payment.Status = PaymentStatus.WAITING Or payment.Status = PaymentStatus.APPROVED Or payment.Status = PaymentStatus.PART_PAID Or payment.Status = PaymentStatus.OUTSTANDING_ON_AO) Then
                 Return payment.Message.Request 'return the original message
             End If
         Next
@@ -429,7 +429,7 @@ Public Class PaymentManager
             For Each payment As IPayment In mPayments
                 ' The match ignores case and surrounding spaces, and the first match wins.
                 ' OUTSTANDING_ON_AO payments are not returned by reference.
-                If payment.Reference.Trim.ToUpperInvariant = reference.Trim.ToUpperInvariant AndAlso (payment.Status = PaymentStatus.OUTSTANDING Or payment.Status = PaymentStatus.APPROVED Or payment.Status = PaymentStatus.PARTLY_PAID) Then
+                If payment.Reference.Trim.ToUpperInvariant = reference.Trim.ToUpperInvariant AndAlso (payment.Status = PaymentStatus.WAITING Or payment.Status = PaymentStatus.APPROVED Or payment.Status = PaymentStatus.PART_PAID) Then
                     Return GenerateBRecord(payment, waiterId)
                 End If
             Next
@@ -470,7 +470,7 @@ Public Class PaymentManager
     Public Function PaymentList() As System.Collections.ObjectModel.Collection(Of IPayment) Implements IPaymentManager.PaymentList
         Dim sumPayments As System.Collections.ObjectModel.Collection(Of IPayment) = New Collections.ObjectModel.Collection(Of IPayment)
         For Each payment As IPayment In mPayments
-            If payment.Status = PaymentStatus.OUTSTANDING Or (payment.Status = PaymentStatus.OUTSTANDING_ON_AO) Or (payment.Status = PaymentStatus.APPROVED) Or (payment.Status = PaymentStatus.PARTLY_PAID) Then
+            If payment.Status = PaymentStatus.WAITING Or (payment.Status = PaymentStatus.OUTSTANDING_ON_AO) Or (payment.Status = PaymentStatus.APPROVED) Or (payment.Status = PaymentStatus.PART_PAID) Then
                 sumPayments.Add(payment)
             End If
         Next
@@ -490,7 +490,7 @@ Public Class PaymentManager
         For Each payment As IPayment In mPayments
             ' This is a substring match, so "12" also matches "A123". The reference must not be
             ' Nothing.
-            If payment.Reference.Trim.ToUpperInvariant.Contains(reference.Trim.ToUpperInvariant) AndAlso (payment.Status = PaymentStatus.OUTSTANDING Or (payment.Status = PaymentStatus.OUTSTANDING_ON_AO) Or (payment.Status = PaymentStatus.APPROVED) Or (payment.Status = PaymentStatus.PARTLY_PAID)) Then
+            If payment.Reference.Trim.ToUpperInvariant.Contains(reference.Trim.ToUpperInvariant) AndAlso (payment.Status = PaymentStatus.WAITING Or (payment.Status = PaymentStatus.OUTSTANDING_ON_AO) Or (payment.Status = PaymentStatus.APPROVED) Or (payment.Status = PaymentStatus.PART_PAID)) Then
                 sumPayments.Add(payment)
             End If
         Next
@@ -510,7 +510,7 @@ Public Class PaymentManager
         For Each payment As IPayment In mPayments
             ' Only a payment that is not already LOCKED can be locked. A second terminal asking
             ' for the same id gets False.
-            If payment.Id = id AndAlso (payment.Status = PaymentStatus.OUTSTANDING Or payment.Status = PaymentStatus.APPROVED Or payment.Status = PaymentStatus.OUTSTANDING_ON_AO Or payment.Status = PaymentStatus.PARTLY_PAID) Then
+            If payment.Id = id AndAlso (payment.Status = PaymentStatus.WAITING Or payment.Status = PaymentStatus.APPROVED Or payment.Status = PaymentStatus.OUTSTANDING_ON_AO Or payment.Status = PaymentStatus.PART_PAID) Then
                 payment.Status = PaymentStatus.LOCKED
                 payment.LockedBy = lockedBy
                 Me.mLogger.WriteLog("Payment id " & payment.Id & " has been locked by " & payment.LockedBy, 0, LogLevelType.Info)
@@ -528,9 +528,9 @@ Public Class PaymentManager
     Public Function UnlockPayment(ByVal id As Decimal) As Boolean Implements IPaymentManager.UnlockPayment
         For Each payment As IPayment In mPayments
             If payment.Id = id AndAlso payment.Status = PaymentStatus.LOCKED Then
-                ' Unlocking always sets OUTSTANDING, whatever status the payment had before it was
+                ' Unlocking always sets WAITING, whatever status the payment had before it was
                 ' locked.
-                payment.Status = PaymentStatus.OUTSTANDING
+                payment.Status = PaymentStatus.WAITING
                 payment.LockedBy = "" 'reset
                 Me.mLogger.WriteLog("Payment id " & payment.Id & " has been unlocked", 0, LogLevelType.Info)
                 Return True 'unlocked
@@ -564,11 +564,11 @@ Public Class PaymentManager
     ''' <remarks></remarks>
     Private Function CheckIfReferenceExists(ByVal reference As String) As Boolean
         For Each payment As IPayment In Me.mPayments
-            ' Unlike the other lookups, this comparison does not trim. A CANCELLED or COMPLETED
+            ' Unlike the other lookups, this comparison does not trim. A CANCELLED or PROCESSED
             ' payment with the same reference is dropped here so that the reference can be used
             ' again.
             If payment.Reference.ToUpperInvariant = reference.ToUpperInvariant Then
-                If payment.Status = PaymentStatus.CANCELLED Or payment.Status = PaymentStatus.COMPLETED Then
+                If payment.Status = PaymentStatus.CANCELLED Or payment.Status = PaymentStatus.PROCESSED Then
                     ' The function returns right after this Remove, so the enumerator is never
                     ' advanced over the changed list.
                     mPayments.Remove(payment)
@@ -624,9 +624,9 @@ Public Class PaymentManager
         Dim list As List(Of Payment) = New List(Of Payment)
         If mPayments IsNot Nothing AndAlso mPayments.Count > 0 Then
             For Each payment As Payment In mPayments
-                ' Every status other than COMPLETED and CANCELLED counts as unpaid, LOCKED
+                ' Every status other than PROCESSED and CANCELLED counts as unpaid, LOCKED
                 ' included.
-                If payment.Status <> PaymentStatus.COMPLETED AndAlso payment.Status <> PaymentStatus.CANCELLED Then list.Add(payment)
+                If payment.Status <> PaymentStatus.PROCESSED AndAlso payment.Status <> PaymentStatus.CANCELLED Then list.Add(payment)
             Next
         End If
         Return list
@@ -641,7 +641,7 @@ Public Class PaymentManager
                 ' Only the head of the queue is handled on each pass. A completed payment at the
                 ' head delays every entry behind it by a minute.
                 Dim payment As IPayment = mPaymentRemovalQueue(0)
-                If payment.Status = PaymentStatus.COMPLETED Then
+                If payment.Status = PaymentStatus.PROCESSED Then
                     Thread.Sleep(60000) 'remove after 1 minutes
                 End If
                 Dim found As Boolean = False
@@ -682,7 +682,7 @@ Public Class PaymentManager
         ' Cancelled and completed payments go through the delayed queue, not instant removal.
         ' RemovePayment refuses LOCKED ones. The event is forwarded with the original sender
         ' either way.
-        If e.Payment.Status = PaymentStatus.CANCELLED Or (e.Payment.Status = PaymentStatus.COMPLETED) Then RemovePayment(e.Payment.Id, False) 'remove from list is we can
+        If e.Payment.Status = PaymentStatus.CANCELLED Or (e.Payment.Status = PaymentStatus.PROCESSED) Then RemovePayment(e.Payment.Id, False) 'remove from list is we can
         RaiseEvent PaymentUpdated(sender, e)
     End Sub
 #End Region

@@ -69,7 +69,7 @@ Public Class PaymentMessage
         If TransactionValue = 0 And Not mboself.allowzerovalue And RequestToken <> "3" Then
             Throw New ValidationException("-40,1," & TransactionValue & "," & CashBack & ",,,,,,,,,,,,,,Purchase/refund value bad or missing,,,")
         End If
-        If MessageType = MessageType.Bill_Payment_Request And RequestToken <> "3" Then
+        If MessageType = MessageType.B And RequestToken <> "3" Then
             If TransactionValue = 0 Then
                 Throw New ValidationException("-40,1," & TransactionValue & "," & CashBack & ",,,,,,,,,,,,,,Purchase/refund value bad or missing,,,")
             End If
@@ -91,7 +91,7 @@ Public Class PaymentMessage
             Throw New ValidationException("-41,1," & TransactionValue & "," & CashBack & ",,,,,,,,,,,,,,Cash-back value bad or missing,,,")
         End If
 
-        If MessageType = MessageType.Bill_Payment_Request AndAlso CashBack <> "" Then
+        If MessageType = MessageType.B AndAlso CashBack <> "" Then
             If CashBack > 0 Then
                 Throw New ValidationException("-41,1," & TransactionValue & "," & CashBack & ",,,,,,,,,,,,,,Cash-back value bad or missing,,,")
             End If

@@ -18,7 +18,7 @@ Public MustInherit Class Pos
 
     Public MustOverride ReadOnly Property Identifier As String Implements IPOS.Identifier
 
-    Protected mStatus As POSStatus = POSStatus.Offline
+    Protected mStatus As POSStatus = POSStatus.DISCONNECTED
     Protected mMessages As New List(Of IMessage)
     Protected mPaymentManager As IPaymentManager
     Protected mTerminalManager As ITerminalManager

@@ -6,7 +6,7 @@ Public Class PosSocketClient
 
     Public Overrides ReadOnly Property ClientType As ClientType
         Get
-            Return PaymentManagerContracts.ClientType.Pos
+            Return PaymentManagerContracts.ClientType.Socket
         End Get
     End Property
 

@@ -97,7 +97,7 @@ Public Class PrintBill_MessageProcessor
 
             Dim bRecordSplit() As String
             Dim payment As IPayment = mPaymentManager.GetPaymentById(CDec(mBillID.Trim()))
-            ' Status becomes DataSent before the send, so it stays that way even when the send
+            ' Status becomes PROCESSING before the send, so it stays that way even when the send
             ' fails and the exception below is thrown.
             SetTerminalUIProperties(payment.Reference)
 
@@ -119,7 +119,7 @@ Public Class PrintBill_MessageProcessor
         mTerminal.Operation = TerminalOperation.PrintBill
         mTerminal.PaymentReference = reference
         mTerminal.EmployeeId = mWaiterID
-        mTerminal.Status = TerminalStatus.DataSent
+        mTerminal.Status = TerminalStatus.PROCESSING
     End Sub
 
 End Class

@@ -258,7 +258,7 @@ Public Class Result_MessageProcessor
         mTerminal.Operation = TerminalOperation.Result
         mTerminal.PaymentReference = reference
         mTerminal.EmployeeId = employeeid
-        mTerminal.Status = TerminalStatus.DataSent
+        mTerminal.Status = TerminalStatus.PROCESSING
     End Sub
 
 End Class

@@ -80,7 +80,7 @@ Public Class Settings
         ' type are skipped without notice.
         For Each route As POSRouteElement In Me.POSConfiguration.PosCollection
             Select Case route.PosType
-                Case POSRouteType.SocketPOS
+                Case POSRouteType.SOCKET
                     Dim sRoute As New SocketPOSRoute()
                     sRoute.Description = route.Description
                     sRoute.IPAddress = route.IPAddress
@@ -91,7 +91,7 @@ Public Class Settings
                     sRoute.PortNumber = route.PortNumber
                     correspondingList.Add(sRoute)
                     Exit Select
-                Case POSRouteType.TextPOS
+                Case POSRouteType.TEXT
                     Dim tRoute As New TextPOSRoute()
                     tRoute.Description = route.Description
                     tRoute.Method = route.PosType

@@ -24,16 +24,16 @@ Public Class SocketPOS
 #Region " PRIVATE METHODS  "
 
     ''' <summary>
-    ''' Only POSSocket clients are accepted. Anything else throws before Status changes.
+    ''' Only Socket clients are accepted. Anything else throws before Status changes.
     ''' </summary>
     Public Sub ConnectSocketPos(ByVal client As ISocketClient) Implements ISocketPOS.ConnectSocketPos
-        If client IsNot Nothing AndAlso client.ClientType = ClientType.POSSocket Then
+        If client IsNot Nothing AndAlso client.ClientType = ClientType.Socket Then
             AddHandler client.ClientDisconnected, AddressOf ClientDisconnectedEventHandler
             AddHandler client.MessageReceived, AddressOf MessageReceivedEventHandler
         Else
             Throw New ArgumentException("Invalid client object")
         End If
-        Status = POSStatus.ReadyToWork
+        Status = POSStatus.CONNECTED
     End Sub
 
     Public Sub DisconnectPos() Implements ISocketPOS.DisconnectPos
@@ -77,7 +77,7 @@ Public Class SocketPOS
             System.Threading.Thread.Sleep(100)
         End While
 
-        Status = POSStatus.ReadyToWork
+        Status = POSStatus.CONNECTED
 
 
         'Instantiate a new message with the new string
@@ -89,7 +89,7 @@ Public Class SocketPOS
 
 
         ' Set to Ready before it is added, so ValidateClient ignores this message.
-        newMessage.Status = MessageStatus.Ready
+        newMessage.Status = MessageStatus.RECEIVED
 
         'Make a copy of the current message for the processors possible load balance
         mMessages.Add(newMessage)
@@ -99,7 +99,7 @@ Public Class SocketPOS
         AddHandler posChannel.Shutdown, AddressOf ShutdownEventHandler
         posChannel.ProcessMessage(newMessage)
 
-        Status = POSStatus.ReadyToWork
+        Status = POSStatus.CONNECTED
 
 
     End Sub
@@ -149,7 +149,7 @@ Public Class SocketPOS
         mStatus = POSStatus.ConnectingManager
         Dim posChannel As IPOSChannel = New SocketPOSChannel(Me, mLogger, mPaymentManager, mTerminalManager, CType(mSettings, Settings))
         Dim result As String = posChannel.ValidateWaiterId(waiterIdMessage, terminalSocketClient)
-        mStatus = POSStatus.ReadyToWork
+        mStatus = POSStatus.CONNECTED
         Return result
     End Function
 
@@ -175,7 +175,7 @@ Public Class SocketPOS
     Private Function ValidateClient(ByVal client As ISocketClient) As Boolean
 
         For Each message As IMessage In Me.Messages
-            If ((message.Status <> MessageStatus.Ready)) Then
+            If ((message.Status <> MessageStatus.RECEIVED)) Then
                 If (client.IPAddress = message.SocketClient.IPAddress AndAlso (client.IncomingPortNumber = message.SocketClient.IncomingPortNumber)) Then
                     Throw New ValidationException("-26,1,,,,,,,,,,,,,,,,Invalid Channel,,,")
                 End If
@@ -187,8 +187,8 @@ Public Class SocketPOS
     End Function
 
     Private Sub ShutdownEventHandler()
-        ' Status returns to ReadyToWork before the shutdown is forwarded.
-        Status = POSStatus.ReadyToWork
+        ' Status returns to CONNECTED before the shutdown is forwarded.
+        Status = POSStatus.CONNECTED
         OnShutdownEvent(Me, New ShutdownEventArgs())
     End Sub
 

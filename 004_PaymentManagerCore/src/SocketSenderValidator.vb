@@ -9,7 +9,7 @@ Public Class SocketSenderValidator
 
         For Each message As IMessage In messages
             If message.Sender.ClientType = ClientType.TERMINAL AndAlso _
-                message.Status <> MessageStatus.ABANDONED AndAlso _
+                message.Status <> MessageStatus.CANCELLED AndAlso _
                     sender.IPAddress = messageSender.IPAddress AndAlso _
                         sender.IncomingPortNumber = messageSender.IncomingPortNumber Then
 

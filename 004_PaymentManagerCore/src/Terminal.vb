@@ -112,10 +112,10 @@ Public Class Terminal
         ' Polls once a second for up to 20 seconds while Busy, then forces Idle and waits another
         ' 5 seconds. The calling thread can block for about 25 seconds.
         Dim timeout As DateTime = Date.Now.AddSeconds(20)
-        While Status = TerminalStatus.Busy And DateTime.Now < timeout
+        While Status = TerminalStatus.PROCESSING And DateTime.Now < timeout
             Thread.Sleep(1000)
         End While
-        Me.Status = TerminalStatus.Idle
+        Me.Status = TerminalStatus.CONNECTED
         Thread.Sleep(5000)
         RaiseEvent TerminalDisconnected(Me, New TerminalDisconnectedEventArgs With {.IPAddress = Me.IPAddress})
         ' Handlers are detached only after TerminalDisconnected has been raised.

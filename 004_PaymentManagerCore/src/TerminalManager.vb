@@ -282,7 +282,7 @@ Public Class TerminalManager
 
     ' A terminal whose IP is already listed replaces the old entry. The old entry's handlers are
     ' detached and TerminalDisconnected is raised for that IP before the new one is added.
-    t.Status = TerminalStatus.Idle
+    t.Status = TerminalStatus.CONNECTED
 
     'Make sure the terminal is not connected already
     RemoveFromConnectedTerminals (t)
@@ -350,7 +350,7 @@ Public Class TerminalManager
                     'Send result to terminal
 
                     'Update state
-                    p.Status = PaymentManagerContracts.PaymentStatus.Processing
+                    p.Status = PaymentManagerContracts.PaymentStatus.TO_BE_SENT
                     ' LockedBy holds the terminal IP while the payment is in flight. It is cleared
                     ' on every failure path.
                     p.LockedBy = t.IPAddress
@@ -375,7 +375,7 @@ Public Class TerminalManager
                         Else
 
                             ' Reset the status to Idle so another payment can be sent
-                            p.Status = PaymentManagerContracts.PaymentStatus.Idle
+                            p.Status = PaymentManagerContracts.PaymentStatus.WAITING
                             p.LockedBy = ""
                             p.LockedDateTime = Nothing
 
@@ -391,7 +391,7 @@ Public Class TerminalManager
                     Else
 
                         ' Reset the status to Idle so another payment can be sent
-                        p.Status = PaymentManagerContracts.PaymentStatus.Idle
+                        p.Status = PaymentManagerContracts.PaymentStatus.WAITING
                         p.LockedBy = ""
                         p.LockedDateTime = Nothing
 
@@ -405,7 +405,7 @@ Public Class TerminalManager
                 Else
 
                     ' Reset the status to Idle so another payment can be sent
-                    p.Status = PaymentManagerContracts.PaymentStatus.Idle
+                    p.Status = PaymentManagerContracts.PaymentStatus.WAITING
                     p.LockedBy = ""
                     p.LockedDateTime = Nothing
 
@@ -433,7 +433,7 @@ Public Class TerminalManager
             If ListOfPaymentsToSend.Count > 0 Then
                 ' A head that is not Idle is removed from the queue rather than sent. A requeued
                 ' payment stays eligible because every failure path resets it to Idle.
-                If ListOfPaymentsToSend(0).Status = PaymentStatus.Idle Then
+                If ListOfPaymentsToSend(0).Status = PaymentStatus.WAITING Then
                     Return ListOfPaymentsToSend(0)
                 Else
                     'Remove this payment from the list
@@ -554,7 +554,7 @@ Public Class TerminalManager
             If terminal.IPAddress = t.IPAddress Then
 
                 ' Make sure we are still connected to terminal
-                If t.Status = TerminalStatus.Disconnected Or t.Status = TerminalStatus.Disconnecting Then
+                If t.Status = TerminalStatus.Disconnected Or t.Status = TerminalStatus.SHUTDOWN Then
 
                     ' Remove
                     RemoveFromConnectedTerminals(t)

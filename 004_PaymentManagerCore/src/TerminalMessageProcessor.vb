@@ -39,8 +39,8 @@ Public Class TerminalMessageProcessor
                     ' runs. GetVAT and Result do the same.
                     mMessage.MessageProcessor = New CloseBill_MessageProcessor(mLogger, mMessage, mTerminal, mPaymentManager)
                     ' FIXED: Temporary Fix - Close Bill message does not seem to receive final response.
-                    mTerminal.Status = TerminalStatus.Idle
-                Case MessageType.GetBillList
+                    mTerminal.Status = TerminalStatus.CONNECTED
+                Case MessageType.BILLLIST
                     mMessage.MessageProcessor = New BillList_MessageProcessor(mMessage, mLogger, mPaymentManager, mTerminal)
                 Case MessageType.GetBill
                     mMessage.MessageProcessor = New GetBill_MessageProcessor(mMessage, mLogger, mPaymentManager, mTerminal)
@@ -51,11 +51,11 @@ Public Class TerminalMessageProcessor
                 Case MessageType.GetVAT
                     mMessage.MessageProcessor = New GetVat_MessageProcessor(mLogger, mMessage, mTerminal, mPaymentManager, mSettings)
                     ' FIXED: Temporary Fix - Close Bill message does not seem to receive final response.
-                    mTerminal.Status = TerminalStatus.Idle
+                    mTerminal.Status = TerminalStatus.CONNECTED
                 Case MessageType.Result
                     mMessage.MessageProcessor = New Result_MessageProcessor(mLogger, mMessage, mTerminal, mPaymentManager)
                     ' FIXED: Temporary Fix - Close Bill message does not seem to receive final response.
-                    mTerminal.Status = TerminalStatus.Idle
+                    mTerminal.Status = TerminalStatus.CONNECTED
                 Case MessageType.Waiter
                     mMessage.MessageProcessor = New Waiter_MessageProcessor(mMessage, mTerminal, mPaymentManager)
                 Case Else

@@ -404,7 +404,7 @@ Public Class TerminalSocketClient
 
     Public Overrides ReadOnly Property ClientType As PaymentManagerContracts.ClientType
         Get
-            Return PaymentManagerContracts.ClientType.TerminalSocket
+            Return PaymentManagerContracts.ClientType.Terminal
         End Get
     End Property
 

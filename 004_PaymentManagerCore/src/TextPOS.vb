@@ -42,14 +42,14 @@ Public Class TextPOS
     Private Sub AddTextHandler(ByVal settings As ISettings)
         Try
             'Start the threads if there is no previous activity
-            If POSType = POSRouteType.TextFile Then
+            If POSType = POSRouteType.TEXT Then
                 mLogger.WriteLog("Creating new text server..", 0, LogServiceLibrary.LogLevelType.Information)
                 mTextServer = New TextServer(settings, mLogger, Wildcard)
                 ' Subscribing before StartServer routes files found at start through this handler
                 ' too.
                 AddHandler mTextServer.NewFileEvent, AddressOf NewFileReceivedHandler
                 mTextServer.StartServer()
-                Status = POSStatus.ReadyToWork
+                Status = POSStatus.CONNECTED
             End If
         Catch ex As Exception
             ' Rethrown unchanged, so constructor callers see the original exception.
@@ -73,7 +73,7 @@ Public Class TextPOS
             ' ConnectingManager.
             System.Threading.Thread.Sleep(100)
         End While
-        Status = POSStatus.ReadyToWork
+        Status = POSStatus.CONNECTED
 
 
         'Instantiate a new message with the new string
@@ -85,7 +85,7 @@ Public Class TextPOS
 
 
         ' Set to Ready before it is added, so ValidateClient skips this message.
-        newMessage.Status = MessageStatus.Ready
+        newMessage.Status = MessageStatus.RECEIVED
 
         'Make a copy of the current message for the processors possible load balance
         mMessages.Add(newMessage)
@@ -95,7 +95,7 @@ Public Class TextPOS
         AddHandler posChannel.Shutdown, AddressOf ShutdownEventHandler
         posChannel.ProcessMessage(newMessage)
 
-        Status = POSStatus.ReadyToWork
+        Status = POSStatus.CONNECTED
 
     End Sub
 
@@ -118,7 +118,7 @@ Public Class TextPOS
         ' The channel's Shutdown event is also handled during waiter validation.
         AddHandler posChannel.Shutdown, AddressOf ShutdownEventHandler
         Dim result As String = posChannel.ValidateWaiterId(waiterIdMessage, terminalSocketClient)
-        mStatus = POSStatus.ReadyToWork
+        mStatus = POSStatus.CONNECTED
         Return result
     End Function
 
@@ -149,7 +149,7 @@ Public Class TextPOS
     ''' </summary>
     Private Function ValidateClient(ByVal client As ITextClient) As Boolean
         For Each message As IMessage In Me.Messages
-            If ((message.Status <> MessageStatus.Ready)) Then
+            If ((message.Status <> MessageStatus.RECEIVED)) Then
                 If (client.InputFileName = message.TextClient.InputFileName) Then
                     Throw New ValidationException("-26,1,,,,,,,,,,,,,,,,Invalid Channel,,,")
                 End If

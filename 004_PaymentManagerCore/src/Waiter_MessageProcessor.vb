@@ -45,7 +45,7 @@ Public Class Waiter_MessageProcessor
     Public Sub ProcessMessage() Implements IMessageProcessor.ProcessMessage
 
         SetTerminalUIProperties()
-        mTerminal.Status = TerminalStatus.DataSent  ' changed to data sent
+        mTerminal.Status = TerminalStatus.PROCESSING  ' changed to data sent
 
         '----create message and pass it to the waiter validation of the POS interface
         Dim msg As String
@@ -108,10 +108,10 @@ Public Class Waiter_MessageProcessor
 #Region " End WAITER Message Processing Support Procedures "
 
     Private Sub SetTerminalUIProperties()
-        mTerminal.Operation = TerminalOperation.Waiter
+        mTerminal.Operation = TerminalOperation.WAITERVALIDATION
         mTerminal.PaymentReference = ""
         mTerminal.EmployeeId = mWaiterID
-        mTerminal.Status = TerminalStatus.DataSent
+        mTerminal.Status = TerminalStatus.PROCESSING
 
     End Sub
 

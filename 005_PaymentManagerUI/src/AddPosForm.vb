@@ -43,14 +43,14 @@ Public Class AddPosForm
                 .PortNumber = Convert.ToInt32(numPortNo.Value),
                 .Description = tbPosName.Text,
                 .PEDIPAddress = usrPEDIP.IPAddress,
-                .POSType = PaymentManagerContracts.POSRouteType.SocketPOS}
+                .POSType = PaymentManagerContracts.POSRouteType.SOCKET}
             added = mGuiController.AddSocketPos(PaymentManagerCore.Utilities.XmlSerializeObject(socketPOS))
         Else
             Dim textPOS As New PaymentManagerCore.TextPOS With {
                 .Wildcard = tbWildcard.Text,
                 .Description = tbPosName.Text,
                 .PEDIPAddress = usrPEDIP.IPAddress,
-                .POSType = PaymentManagerContracts.POSRouteType.TextPOS}
+                .POSType = PaymentManagerContracts.POSRouteType.TEXT}
             added = mGuiController.AddTextPos(PaymentManagerCore.Utilities.XmlSerializeObject(textPOS))
         End If
         If added Then

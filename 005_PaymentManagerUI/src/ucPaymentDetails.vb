@@ -30,7 +30,7 @@ Public Class ucPaymentDetails
                 pbPaymentStatus.Image = My.Resources.Completed
             Case PaymentStatus.UnLocked
                 pbPaymentStatus.Image = My.Resources.Unlock
-            Case PaymentStatus.Deleted
+            Case PaymentStatus.CANCELLED
                 pbPaymentStatus.Image = My.Resources.Delete
             ' Any status without its own icon disposes whatever image is showing and leaves the
             ' box empty.

@@ -29,7 +29,7 @@ Public Class ucPosDetails
 
         ' A text till edits only its wildcard; a socket till edits its address and port instead.
         ' Name and card terminal address are editable for both.
-        If mPos.POSType = PaymentManagerContracts.POSRouteType.TextPOS Then
+        If mPos.POSType = PaymentManagerContracts.POSRouteType.TEXT Then
             numPortNo.Enabled = False
             usrPOSIP.Enabled = False
             tbWildcard.Enabled = True
@@ -48,9 +48,9 @@ Public Class ucPosDetails
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
         ' Any other route type saves nothing.
         Select Case mPos.POSType
-            Case PaymentManagerContracts.POSRouteType.SocketPOS
+            Case PaymentManagerContracts.POSRouteType.SOCKET
                 SaveSocketPOS()
-            Case PaymentManagerContracts.POSRouteType.TextPOS
+            Case PaymentManagerContracts.POSRouteType.TEXT
                 SaveTextPOS()
         End Select
 
@@ -119,14 +119,14 @@ Public Class ucPosDetails
     Private Sub ClearControls()
 
         Select Case mPos.POSType
-            Case PaymentManagerContracts.POSRouteType.SocketPOS
+            Case PaymentManagerContracts.POSRouteType.SOCKET
                 ' A till typed SocketPOS must implement ISocketPOS, or the next line fails.
                 Dim socketPOS = TryCast(mPos, PaymentManagerContracts.ISocketPOS)
                 usrPOSIP.IPAddress = socketPOS.IPAddress
                 ' The port must lie within 0 to 65535, or the port box throws.
                 numPortNo.Value = socketPOS.PortNumber
                 tbWildcard.Text = ""
-            Case PaymentManagerContracts.POSRouteType.TextPOS
+            Case PaymentManagerContracts.POSRouteType.TEXT
                 Dim TextPos = TryCast(mPos, PaymentManagerContracts.ITextPOS)
                 numPortNo.Value = 0
                 tbWildcard.Text = TextPos.Wildcard

@@ -99,7 +99,7 @@ Public Class ucPosEntry
             Me.shapeStatus.FillGradientColor = Color.White
             Me.shapeStatus.FillGradientStyle = FillGradientStyle.BackwardDiagonal
 
-            If Me.Status = POSStatus.POS_Available Then
+            If Me.Status = POSStatus.CONNECTED Then
 
                 If Me.Animate Then
                     ' Three cycles of 400 ms green and 400 ms gray keep the UI thread busy for 2.4
@@ -123,11 +123,11 @@ Public Class ucPosEntry
 
                 Me.shapeStatus.FillColor = Color.Orange
                 Me.Refresh()
-            ElseIf Me.Status = POSStatus.POS_Offline Then
+            ElseIf Me.Status = POSStatus.DISCONNECTED Then
                 Me.shapeStatus.FillColor = Color.Orange
-            ElseIf Me.Status = POSStatus.POS_Connecting Then
+            ElseIf Me.Status = POSStatus.ConnectingManager Then
                 Me.shapeStatus.FillColor = Color.Gray
-            ElseIf Me.Status = POSStatus.POS_Error Then
+            ElseIf Me.Status = POSStatus.SHUTDOWN Then
                 Me.shapeStatus.FillColor = Color.Red
             End If
 

@@ -41,7 +41,7 @@ Public Class ucSettingsPanel
         If Me.cbUseTextCloseBill.Checked Then
             newSettings.CloseBillSettings.Method = POSRouteType.Text
         Else
-            newSettings.CloseBillSettings.Method = POSRouteType.IP
+            newSettings.CloseBillSettings.Method = POSRouteType.SOCKET
         End If
         newSettings.CloseBillSettings.PortNumber = Convert.ToInt32(Me.numCloseBillPort.Value)
         newSettings.CloseBillSettings.WildCard = Me.tbCloseBillPrefix.Text
@@ -52,7 +52,7 @@ Public Class ucSettingsPanel
         If Me.cbUseTextWaiterValidation.Checked Then
             newSettings.WaiterValidationSettings.Method = POSRouteType.Text
         Else
-            newSettings.WaiterValidationSettings.Method = POSRouteType.IP
+            newSettings.WaiterValidationSettings.Method = POSRouteType.SOCKET
         End If
         newSettings.WaiterValidationSettings.PortNumber = Convert.ToInt32(Me.numWaiterValidationPort.Value)
         newSettings.WaiterValidationSettings.WildCard = Me.tbWaiterValidationPrefix.Text

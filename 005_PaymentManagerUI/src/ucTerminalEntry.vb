@@ -77,10 +77,10 @@ Public Class ucTerminalEntry
 
         ' A value with no matching case leaves the label's previous text in place.
         Select Case operation
-            Case TerminalOperation.Default_Idle
+            Case TerminalOperation.UNKNOWN
                 ' Idle shows an empty label rather than a word.
                 Me.lblOperation.Text = ""
-            Case TerminalOperation.FetchPayments
+            Case TerminalOperation.BILLLIST
                 Me.lblOperation.Text = "Fetching Payments"
             Case TerminalOperation.CloseBill
                 Me.lblOperation.Text = "Close Bill"

@@ -21,7 +21,7 @@ Public Class ucTerminalPanel
                 Dim terminalEntry As New ucTerminalEntry(terminal.IPAddress)
                 ' Passes the entry's own empty waiter id, so each entry starts idle with no waiter
                 ' or reference.
-                terminalEntry.UpdateInfo(terminalEntry.WaiterId, "", TerminalOperation.Default_Idle)
+                terminalEntry.UpdateInfo(terminalEntry.WaiterId, "", TerminalOperation.UNKNOWN)
                 TerminalListPanel.Add(terminalEntry)
             Next
         End If

@@ -24,13 +24,16 @@ Public Class MonitorTests
         Using service As New ServiceDomain(host:=True)
             Dim controller As New GUIController()
             Dim till = Utilities.XmlDeserializeObject(Of List(Of Pos))(controller.GetPos()).OfType(Of SocketPOS)().Single(Function(p) p.Description = "TILL 1")
-            Dim edited As New SocketPOS With {.IPAddress = till.IPAddress, .PortNumber = till.PortNumber, .Description = "TILL 9", .PEDIPAddress = till.PEDIPAddress, .POSType = POSRouteType.SocketPOS}
+            Dim edited As New SocketPOS With {.IPAddress = till.IPAddress, .PortNumber = till.PortNumber, .Description = "TILL 9", .PEDIPAddress = till.PEDIPAddress, .POSType = POSRouteType.SOCKET}
             Assert.True(controller.UpdateSocketPos(Utilities.XmlSerializeObject(till), Utilities.XmlSerializeObject(edited)))
-            Assert.True(controller.AddTextPos(Utilities.XmlSerializeObject(New TextPOS With {.Wildcard = "NT", .Description = "NEW TEXT TILL", .PEDIPAddress = "127.0.0.3", .POSType = POSRouteType.TextPOS})))
+            Assert.True(controller.AddTextPos(Utilities.XmlSerializeObject(New TextPOS With {.Wildcard = "NT", .Description = "NEW TEXT TILL", .PEDIPAddress = "127.0.0.3", .POSType = POSRouteType.TEXT})))
             Dim tills = controller.GetPos()
             Assert.Contains("<Description>TILL 9</Description>", tills)
             Assert.DoesNotContain("<Description>TILL 1</Description>", tills)
             Assert.Contains("<Wildcard>NT</Wildcard>", tills)
+            Dim written = Text.RegularExpressions.Regex.Matches(File.ReadAllText(ServiceDomain.ConfigFile), "PosType=""(\w+)""").Cast(Of Text.RegularExpressions.Match)().ToList()
+            Assert.NotEmpty(written)
+            Assert.All(written, Sub(m) Assert.Contains(m.Groups(1).Value, {"SOCKET", "TEXT"}))
             Assert.Contains("PAYMENT LODGED", Device.Send(TillTests.Till, PaymentManagerTests.BRecord("TABLE 1")))
 
             Assert.True(controller.DeletePos("127.0.0.2"))

@@ -46,7 +46,7 @@ Public Class PaymentManagerTests
         Assert.False(manager.CancelPayment(payment.Id))
 
         Assert.True(manager.UnlockPayment(payment.Id))
-        Assert.Equal(PaymentStatus.OUTSTANDING, payment.Status)
+        Assert.Equal(PaymentStatus.WAITING, payment.Status)
         Assert.True(manager.CancelPayment(payment.Id))
         Assert.Equal(PaymentStatus.CANCELLED, payment.Status)
         Assert.False(manager.UnlockPayment(payment.Id))

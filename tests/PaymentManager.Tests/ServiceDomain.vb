@@ -57,6 +57,7 @@ Public NotInheritable Class ServiceDomain
 
     Public Shared ReadOnly TextFolder As String = "/tmp/PaymentManager/Text/"
     Public Shared ReadOnly TempFile As String = Path.Combine(Path.GetTempPath(), "PaymentManager.temp")
+    Public Shared ReadOnly ConfigFile As String = Path.Combine(Path.GetTempPath(), "PaymentManagerTests.config")
 
     Private mDomain As AppDomain
     Private mHosted As Boolean
@@ -87,11 +88,10 @@ Public NotInheritable Class ServiceDomain
     ''' anything.
     ''' </summary>
     Friend Shared Function CreateDomain(config As String) As AppDomain
-        Dim configFile = Path.Combine(Path.GetTempPath(), "PaymentManagerTests.config")
-        File.WriteAllText(configFile, config)
+        File.WriteAllText(ConfigFile, config)
         Dim setup As New AppDomainSetup()
         setup.ApplicationBase = Folder
-        setup.ConfigurationFile = configFile
+        setup.ConfigurationFile = ConfigFile
         Dim domain = AppDomain.CreateDomain("PaymentManagerService", Nothing, setup)
         domain.ExecuteAssembly(Path.Combine(Folder, "PaymentManagerService.exe"))
         Return domain

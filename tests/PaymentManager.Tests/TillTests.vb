@@ -38,7 +38,7 @@ Public Class TillTests
     Public Sub BillInfoAndCancelFollowThePaymentsLock()
         Using service As New ServiceDomain()
             Device.Send(Till, PaymentManagerTests.BRecord("TABLE 3"))
-            Assert.StartsWith("BILLINFO,1,", Device.Send(Till, "BILLINFO,TABLE 3"))
+            Assert.StartsWith("BILLINFO,1,WAITING,", Device.Send(Till, "BILLINFO,TABLE 3"))
             Assert.StartsWith("-77,", Device.Send(Till, "BILLINFO,NO SUCH TABLE"))
 
             Assert.True(CBool(service.Runner.Api("LockPayment", 1D)))
