@@ -1,6 +1,7 @@
 ''' <summary>
 ''' The service hosts one instance and hands every call to its UserInterfaceManager. Calls may run
-''' at the same time: the monitor polls GetProgressPercentage while UpdateSettings runs.
+''' at the same time (the monitor polls GetProgressPercentage while UpdateSettings runs), though
+''' Mono's host answers them one at a time.
 ''' </summary>
 <ServiceBehavior(InstanceContextMode:=InstanceContextMode.Single, ConcurrencyMode:=ConcurrencyMode.Multiple)>
 Public Class ClientService

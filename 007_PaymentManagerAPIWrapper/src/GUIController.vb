@@ -16,64 +16,77 @@ Public Class GUIController
         mClientService = New ChannelFactory(Of IClientService)(binding, New EndpointAddress("http://localhost:29001/PaymentManagerAPI/")).CreateChannel()
     End Sub
 
+    ''' <summary>
+    ''' Mono's HttpWebRequest continues a request on the SynchronizationContext of the thread that
+    ''' sent it. Sent from the monitor's UI thread, the answer would wait for that thread while it
+    ''' waits for the answer, so every call is made on a thread-pool thread and the caller waits
+    ''' for its result (or its exception).
+    ''' </summary>
+    Private Function CallService(Of T)(ByVal operation As Func(Of IClientService, T)) As T
+        Return Threading.Tasks.Task.Run(Function() operation(mClientService)).GetAwaiter().GetResult()
+    End Function
+
     Public Function RegisterClient(ByVal ipAddress As String, ByVal portNumber As Integer) As Boolean
-        Return mClientService.RegisterClient(ipAddress, portNumber)
+        Return CallService(Function(service) service.RegisterClient(ipAddress, portNumber))
     End Function
 
     Public Function GetPayments() As String
-        Return mClientService.GetPayments()
+        Return CallService(Function(service) service.GetPayments())
     End Function
 
     Public Function GetPos() As String
-        Return mClientService.GetPos()
+        Return CallService(Function(service) service.GetPos())
     End Function
 
     Public Function GetTerminals() As String
-        Return mClientService.GetTerminals()
+        Return CallService(Function(service) service.GetTerminals())
     End Function
 
     Public Function GetSettings() As String
-        Return mClientService.GetSettings()
+        Return CallService(Function(service) service.GetSettings())
     End Function
 
     Public Sub UpdateSettings(ByVal newConfiguration As String)
-        mClientService.UpdateSettings(newConfiguration)
+        CallService(Function(service)
+                        service.UpdateSettings(newConfiguration)
+                        Return True
+                    End Function)
     End Sub
 
     Public Function GetProgressPercentage() As Decimal
-        Return mClientService.GetProgressPercentage()
+        Return CallService(Function(service) service.GetProgressPercentage())
     End Function
 
     Public Function AddSocketPos(ByVal data As String) As Boolean
-        Return mClientService.AddSocketPos(data)
+        Return CallService(Function(service) service.AddSocketPos(data))
     End Function
 
     Public Function AddTextPos(ByVal data As String) As Boolean
-        Return mClientService.AddTextPos(data)
+        Return CallService(Function(service) service.AddTextPos(data))
     End Function
 
     Public Function UpdateSocketPos(ByVal oldData As String, ByVal newData As String) As Boolean
-        Return mClientService.UpdateSocketPos(oldData, newData)
+        Return CallService(Function(service) service.UpdateSocketPos(oldData, newData))
     End Function
 
     Public Function UpdateTextPos(ByVal oldData As String, ByVal newData As String) As Boolean
-        Return mClientService.UpdateTextPos(oldData, newData)
+        Return CallService(Function(service) service.UpdateTextPos(oldData, newData))
     End Function
 
     Public Function DeletePos(ByVal ipAddress As String) As Boolean
-        Return mClientService.DeletePos(ipAddress)
+        Return CallService(Function(service) service.DeletePos(ipAddress))
     End Function
 
     Public Function LockPayment(ByVal paymentId As Decimal) As Boolean
-        Return mClientService.LockPayment(paymentId)
+        Return CallService(Function(service) service.LockPayment(paymentId))
     End Function
 
     Public Function UnlockPayment(ByVal paymentId As Decimal) As Boolean
-        Return mClientService.UnlockPayment(paymentId)
+        Return CallService(Function(service) service.UnlockPayment(paymentId))
     End Function
 
     Public Function DeletePayment(ByVal paymentId As Decimal) As Boolean
-        Return mClientService.DeletePayment(paymentId)
+        Return CallService(Function(service) service.DeletePayment(paymentId))
     End Function
 
 End Class

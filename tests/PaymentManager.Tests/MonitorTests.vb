@@ -71,16 +71,29 @@ Public Class MonitorTests
 
     <Fact>
     Public Sub SettingsUpdateRestartsTheServiceWithTheNewValues()
-        Using service As New ServiceDomain(host:=True), monitor As New Device("127.0.0.1", 29050)
-            Dim controller As New GUIController()
-            controller.RegisterClient("127.0.0.1", 29050)
-            Dim settings = controller.GetSettings()
-            Assert.Contains("<LegacyMode>false</LegacyMode>", settings)
-            controller.UpdateSettings(settings.Replace("<LegacyMode>false</LegacyMode>", "<LegacyMode>true</LegacyMode>"))
-            Assert.Equal(0D, controller.GetProgressPercentage())
-            Assert.Contains("<LegacyMode>true</LegacyMode>", controller.GetSettings())
-            Assert.Contains("PAYMENT MANAGER STARTUP", monitor.WaitFor("PAYMENT MANAGER STARTUP"))
-        End Using
+        Dim context = Threading.SynchronizationContext.Current
+        Try
+            Using service As New ServiceDomain(host:=True), monitor As New Device("127.0.0.1", 29050)
+                ' Called as the settings panel calls it: updated on a worker thread and polled from a
+                ' thread with the UI's synchronization context.
+                Threading.SynchronizationContext.SetSynchronizationContext(New Windows.Forms.WindowsFormsSynchronizationContext())
+                Dim controller As New GUIController()
+                controller.RegisterClient("127.0.0.1", 29050)
+                Dim settings = controller.GetSettings()
+                Assert.Contains("<LegacyMode>false</LegacyMode>", settings)
+                Dim update = Threading.Tasks.Task.Run(Sub() controller.UpdateSettings(settings.Replace("<LegacyMode>false</LegacyMode>", "<LegacyMode>true</LegacyMode>")))
+                Do Until update.IsCompleted
+                    Assert.InRange(controller.GetProgressPercentage(), 0D, 100D)
+                    Threading.Thread.Sleep(400)
+                Loop
+                update.GetAwaiter().GetResult()
+                Assert.Equal(0D, controller.GetProgressPercentage())
+                Assert.Contains("<LegacyMode>true</LegacyMode>", controller.GetSettings())
+                Assert.Contains("PAYMENT MANAGER STARTUP", monitor.WaitFor("PAYMENT MANAGER STARTUP"))
+            End Using
+        Finally
+            Threading.SynchronizationContext.SetSynchronizationContext(context)
+        End Try
     End Sub
 
     <Fact>
