@@ -10,10 +10,11 @@ Public Class AddPosForm
     Private rbSocket As New RadioButton With {.Text = "Socket POS", .Checked = True, .Location = New Point(110, 12), .AutoSize = True}
     Private rbText As New RadioButton With {.Text = "Text POS", .Location = New Point(210, 12), .AutoSize = True}
     Private tbPosName As New TextBox With {.Location = New Point(110, 40), .Width = 180}
-    Private usrPOSIP As New ucIPAddress With {.Location = New Point(110, 70)}
+    Private ErrorProvider1 As New ErrorProvider
+    Private usrPOSIP As New ucIPAddress With {.Location = New Point(110, 70), .ErrorProvider = ErrorProvider1}
     Private numPortNo As New NumericUpDown With {.Location = New Point(110, 100), .Maximum = 65535}
     Private tbWildcard As New TextBox With {.Location = New Point(110, 130), .Width = 80, .Enabled = False}
-    Private usrPEDIP As New ucIPAddress With {.Location = New Point(110, 160)}
+    Private usrPEDIP As New ucIPAddress With {.Location = New Point(110, 160), .ErrorProvider = ErrorProvider1}
     Private WithEvents btnAdd As New Button With {.Text = "Add", .Location = New Point(110, 200)}
     Private WithEvents btnCancel As New Button With {.Text = "Cancel", .Location = New Point(200, 200)}
 

@@ -48,6 +48,7 @@ Partial Class ucPaymentsPanel
         'PaymentListPanel
         '
         Me.PaymentListPanel.AutoSize = True
+        Me.PaymentListPanel.FlowDirection = System.Windows.Forms.FlowDirection.TopDown
         Me.PaymentListPanel.Location = New System.Drawing.Point(4, 4)
         Me.PaymentListPanel.MaximumSize = New System.Drawing.Size(297, 0)
         Me.PaymentListPanel.Name = "PaymentListPanel"

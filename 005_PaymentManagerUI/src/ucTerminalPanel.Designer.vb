@@ -31,6 +31,7 @@ Partial Class ucTerminalPanel
         'TerminalListPanel
         '
         Me.TerminalListPanel.AutoSize = True
+        Me.TerminalListPanel.FlowDirection = System.Windows.Forms.FlowDirection.TopDown
         Me.TerminalListPanel.Location = New System.Drawing.Point(3, 3)
         Me.TerminalListPanel.MaximumSize = New System.Drawing.Size(297, 0)
         Me.TerminalListPanel.Name = "TerminalListPanel"

@@ -1,0 +1,47 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports PaymentManagerCore
+
+''' <summary>
+''' The monitor's screens in a shown window: the new-till form's address boxes and the lists of
+''' payments and terminals.
+''' </summary>
+Public Class MonitorScreenTests
+
+    Private Shared Function Member(owner As Object, name As String) As Object
+        Dim flags = BindingFlags.NonPublic Or BindingFlags.Instance
+        Dim t = owner.GetType()
+        Return If(t.GetProperty(name, flags)?.GetValue(owner), t.GetField(name, flags).GetValue(owner))
+    End Function
+
+    <Fact>
+    Public Sub AddPosFormValidatesATypedAddress()
+        Using form As New PaymentManagerUI.AddPosForm(Nothing)
+            form.Show()
+            Dim address = CType(Member(form, "usrPOSIP"), PaymentManagerUI.ucIPAddress)
+            address.IPAddress = "127.0.0.5"
+            Dim e As New System.ComponentModel.CancelEventArgs()
+            GetType(PaymentManagerUI.ucIPAddress).GetMethod("tbBlock_Validating", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(address, {Member(address, "tbBlock1"), e})
+            Assert.False(e.Cancel)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PaymentsAndTerminalsListsShowEveryEntry()
+        Dim payments = Enumerable.Range(1, 3).Select(Function(i) New Payment With {.Id = i, .Reference = "TABLE " & i}).ToList()
+        Dim terminals = Enumerable.Range(1, 3).Select(Function(i) New Terminal With {.IPAddress = "127.0.0." & (i + 2)}).ToList()
+        Using window As New Form With {.ClientSize = New Drawing.Size(800, 450)},
+              paymentsPanel As New PaymentManagerUI.ucPaymentsPanel(payments, Nothing),
+              terminalsPanel As New PaymentManagerUI.ucTerminalPanel(terminals, Nothing)
+            For Each screen In New Control() {paymentsPanel, terminalsPanel}
+                window.Controls.Clear()
+                window.Controls.Add(screen)
+                window.Show()
+                Application.DoEvents()
+                Dim list = CType(Member(screen, If(screen Is paymentsPanel, "PaymentListPanel", "TerminalListPanel")), Control)
+                Assert.Equal(3, list.Controls.Count)
+                Assert.All(list.Controls.Cast(Of Control)(), Sub(entry) Assert.InRange(entry.Bottom, entry.Height, list.ClientSize.Height))
+            Next
+        End Using
+    End Sub
+End Class
