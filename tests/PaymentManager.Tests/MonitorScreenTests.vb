@@ -3,8 +3,9 @@ Imports System.Windows.Forms
 Imports PaymentManagerCore
 
 ''' <summary>
-''' The monitor's screens in a shown window: the new-till form's address boxes and the lists of
-''' payments and terminals.
+''' The monitor's screens in a shown window (their checks run while the focus is in them): the
+''' settings panel on the settings the service gives, the new-till form's address boxes and the
+''' lists of payments and terminals.
 ''' </summary>
 Public Class MonitorScreenTests
 
@@ -42,6 +43,33 @@ Public Class MonitorScreenTests
                 Assert.Equal(3, list.Controls.Count)
                 Assert.All(list.Controls.Cast(Of Control)(), Sub(entry) Assert.InRange(entry.Bottom, entry.Height, list.ClientSize.Height))
             Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SettingsPanelRefusesAnEmptyPathAndABadExtension()
+        Dim settingsXml As String
+        Using service As New ServiceDomain()
+            settingsXml = CStr(service.Runner.Api("GetSettings"))
+        End Using
+        Using window As New Form(), panel As New PaymentManagerUI.ucSettingsPanel(Utilities.XmlDeserializeObject(Of Settings)(settingsXml), Nothing)
+            window.Controls.Add(panel)
+            window.Show()
+            Dim errors = CType(Member(panel, "ErrorProvider1"), ErrorProvider)
+            Dim check = Function(field As String, text As String) As String
+                            Dim box = CType(Member(panel, field), TextBox)
+                            box.Focus()
+                            Application.DoEvents()
+                            box.Text = text
+                            Dim e As New System.ComponentModel.CancelEventArgs()
+                            GetType(PaymentManagerUI.ucSettingsPanel).GetMethod(field & "_Validating", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(panel, {box, e})
+                            Return If(e.Cancel, errors.GetError(box), box.Text)
+                        End Function
+            Assert.Equal("Invalid file path", check("tbInputFilePath", ""))
+            Assert.Equal("Invalid file path", check("tbInputFilePath", "tmp"))
+            Assert.Equal("C:\tmp\", check("tbInputFilePath", "C:\tmp"))
+            Assert.Equal("Invalid extension", check("tbInputFileExtension", "."))
+            Assert.Equal("txt", check("tbInputFileExtension", ".txt"))
         End Using
     End Sub
 End Class
