@@ -19,11 +19,17 @@ Public Class GUIController
     ''' <summary>
     ''' Mono's HttpWebRequest continues a request on the SynchronizationContext of the thread that
     ''' sent it. Sent from the monitor's UI thread, the answer would wait for that thread while it
-    ''' waits for the answer, so every call is made on a thread-pool thread and the caller waits
-    ''' for its result (or its exception).
+    ''' waits for the answer, so each call is made without the caller's context, which is restored
+    ''' afterwards.
     ''' </summary>
     Private Function CallService(Of T)(ByVal operation As Func(Of IClientService, T)) As T
-        Return Threading.Tasks.Task.Run(Function() operation(mClientService)).GetAwaiter().GetResult()
+        Dim context = Threading.SynchronizationContext.Current
+        Threading.SynchronizationContext.SetSynchronizationContext(Nothing)
+        Try
+            Return operation(mClientService)
+        Finally
+            Threading.SynchronizationContext.SetSynchronizationContext(context)
+        End Try
     End Function
 
     Public Function RegisterClient(ByVal ipAddress As String, ByVal portNumber As Integer) As Boolean
