@@ -28,6 +28,7 @@ Public Class Generic_MessageProcessor
         If mTerminalManager.Send(terminal, mMessage.Request, "", 4096, False, True, True, 200) Then
             mMessage.Response = terminal.Client.LastReceived
         Else
+            SetErrorMessage()
             mMessage.Response = mErrorMessage
         End If
 

@@ -66,11 +66,16 @@ Public Class TillTests
     End Sub
 
     <Fact>
-    Public Sub PedCommandRelaysThePedsReply()
-        Using service As New ServiceDomain(), pedDevice As New Device(Ped)
-            pedDevice.Reply = "0,1,,,,,,,,,,,,,,,REQINFO OK,,,"
-            Assert.Equal(pedDevice.Reply, Device.Send(Till, "REQINFO,1"))
-            Assert.Contains("REQINFO,1", pedDevice.WaitFor("REQINFO"))
+    Public Sub PedCommandRelaysThePedsReplyOrAnswersUnsuccessful()
+        Using service As New ServiceDomain()
+            Dim reply = Device.Send(Till, "REQINFO,1", 70000)
+            Assert.StartsWith("-77,1,", reply)
+            Assert.Contains("REQINFO UNSUCCESSFUL", reply)
+            Using pedDevice As New Device(Ped)
+                pedDevice.Reply = "0,1,,,,,,,,,,,,,,,REQINFO OK,,,"
+                Assert.Equal(pedDevice.Reply, Device.Send(Till, "REQINFO,1"))
+                Assert.Contains("REQINFO,1", pedDevice.WaitFor("REQINFO"))
+            End Using
         End Using
     End Sub
 
