@@ -84,10 +84,11 @@ Public Class TerminalSocketClient
 
             mSendTimeOut = False
 
+            ' While a reply is awaited, what follows the ACK in the same read is that reply.
+            If mWaitingResponse AndAlso message.Length > 1 AndAlso message.Substring(0, 1) = ChrW(6) Then message = message.Substring(1)
+
             'Set the acknowledgement flag is arrives an ACK
             If message.Substring(0, 1) = ChrW(6) Then
-                ' Anything after the ACK byte in the same read is dropped, because this branch
-                ' returns before the message is examined further.
                 mAckReceived = True
                 If mWaitingResponse Then
                     ' Re-arm only while a reply is awaited, so the reply after the ACK is read.

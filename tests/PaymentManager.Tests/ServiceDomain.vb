@@ -151,12 +151,9 @@ Public NotInheritable Class Device
                     SyncLock mReceived
                         mReceived.Append(Encoding.Default.GetString(buffer, 0, length).Replace(ChrW(0), ""))
                     End SyncLock
-                    If Acknowledge Then stream.Write({6}, 0, 1)
-                    If Reply IsNot Nothing Then
-                        Thread.Sleep(200)
-                        Dim data = Encoding.Default.GetBytes(Reply)
-                        stream.Write(data, 0, data.Length)
-                    End If
+                    ' The ACK and the reply go out in one write, as one read on the other side.
+                    Dim data = Encoding.Default.GetBytes(If(Acknowledge, ChrW(6), "") & Reply)
+                    If data.Length > 0 Then stream.Write(data, 0, data.Length)
                 Loop
             End Using
         Catch
