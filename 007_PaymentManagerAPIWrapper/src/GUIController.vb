@@ -13,6 +13,9 @@ Public Class GUIController
         binding.MaxBufferSize = 10485760
         binding.ReaderQuotas.MaxStringContentLength = 10485760
         binding.ReaderQuotas.MaxArrayLength = 10485760
+        ' A till or settings change restarts the service, which gives each terminal still processing
+        ' up to 25 s, so a call waits as long as the service's side does.
+        binding.SendTimeout = TimeSpan.FromMinutes(10)
         mClientService = New ChannelFactory(Of IClientService)(binding, New EndpointAddress("http://localhost:29001/PaymentManagerAPI/")).CreateChannel()
     End Sub
 

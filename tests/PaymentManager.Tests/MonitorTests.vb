@@ -21,7 +21,12 @@ Public Class MonitorTests
 
     <Fact>
     Public Sub TillsAreEditedAddedAndDeletedThroughTheService()
-        Using service As New ServiceDomain(host:=True)
+        Using service As New ServiceDomain(host:=True), first As New Device("127.0.0.3"), second As New Device("127.0.0.4"), third As New Device("127.0.0.7")
+            ' Three terminals still processing a request make the restart outlast WCF's default minute.
+            For Each terminal In {"127.0.0.3", "127.0.0.4", "127.0.0.7"}
+                Device.Send(terminal, "BILLLIST,100,,REQUEST")
+            Next
+            third.WaitFor("DONE")
             Dim controller As New GUIController()
             Dim till = Utilities.XmlDeserializeObject(Of List(Of Pos))(controller.GetPos()).OfType(Of SocketPOS)().Single(Function(p) p.Description = "TILL 1")
             Dim edited As New SocketPOS With {.IPAddress = till.IPAddress, .PortNumber = till.PortNumber, .Description = "TILL 9", .PEDIPAddress = till.PEDIPAddress, .POSType = POSRouteType.SOCKET}
