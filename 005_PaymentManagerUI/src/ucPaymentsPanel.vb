@@ -18,6 +18,12 @@ Public Class ucPaymentsPanel
         End If
     End Sub
 
+    Private Sub ucPaymentsPanel_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' The list was filled before the screen was shown: laying the scroll panel out again gives
+        ' it the list's size, so a list longer than the screen has its scroll bar from the start.
+        ScrollPanel.PerformLayout()
+    End Sub
+
     Private Sub ShowPaymentsPanel(ByVal sender As ucPaymentEntry)
         Dim adp As New ucPaymentDetails(sender.Payment, Me.mGuiController)
         AddHandler adp.Reload, AddressOf ReloadHandler

@@ -29,6 +29,12 @@ Public Class ucPosPanel
 
     End Sub
 
+    Private Sub ucPosPanel_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' The list was filled before the screen was shown: laying the scroll panel out again gives
+        ' it the list's size, so a list longer than the screen has its scroll bar from the start.
+        ScrollPanel.PerformLayout()
+    End Sub
+
     Private Sub ShowPosDetails(ByVal sender As ucPosEntry)
 
         Dim view As New ucPosDetails(sender.Pos, mGuiController)

@@ -27,6 +27,12 @@ Public Class ucTerminalPanel
         End If
     End Sub
 
+    Private Sub ucTerminalPanel_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' The list was filled before the screen was shown: laying the scroll panel out again gives
+        ' it the list's size, so a list longer than the screen has its scroll bar from the start.
+        ScrollPanel.PerformLayout()
+    End Sub
+
     Public Sub ProcessLine(ByVal line As String)
         If Not line Is Nothing AndAlso Not line Is String.Empty Then
 

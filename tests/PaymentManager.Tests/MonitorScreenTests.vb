@@ -28,20 +28,30 @@ Public Class MonitorScreenTests
     End Sub
 
     <Fact>
-    Public Sub PaymentsAndTerminalsListsShowEveryEntry()
-        Dim payments = Enumerable.Range(1, 3).Select(Function(i) New Payment With {.Id = i, .Reference = "TABLE " & i}).ToList()
-        Dim terminals = Enumerable.Range(1, 3).Select(Function(i) New Terminal With {.IPAddress = "127.0.0." & (i + 2)}).ToList()
+    Public Sub ListsShowEveryEntryAndScrollToTheLast()
+        Dim payments = Enumerable.Range(1, 8).Select(Function(i) New Payment With {.Id = i, .Reference = "TABLE " & i}).ToList()
+        Dim terminals = Enumerable.Range(1, 8).Select(Function(i) New Terminal With {.IPAddress = "127.0.0." & (i + 2)}).ToList()
+        Dim tills = Enumerable.Range(1, 8).Select(Function(i) CType(New SocketPOS With {.Id = i, .Description = "TILL " & i}, Pos)).ToList()
         Using window As New Form With {.ClientSize = New Drawing.Size(800, 450)},
               paymentsPanel As New PaymentManagerUI.ucPaymentsPanel(payments, Nothing),
-              terminalsPanel As New PaymentManagerUI.ucTerminalPanel(terminals, Nothing)
-            For Each screen In New Control() {paymentsPanel, terminalsPanel}
+              terminalsPanel As New PaymentManagerUI.ucTerminalPanel(terminals, Nothing),
+              tillsPanel As New PaymentManagerUI.ucPosPanel(tills, Nothing)
+            ' As MainForm does, each screen goes into the shown window.
+            window.Show()
+            For Each screen In New Control() {paymentsPanel, terminalsPanel, tillsPanel}
                 window.Controls.Clear()
                 window.Controls.Add(screen)
-                window.Show()
                 Application.DoEvents()
-                Dim list = CType(Member(screen, If(screen Is paymentsPanel, "PaymentListPanel", "TerminalListPanel")), Control)
-                Assert.Equal(3, list.Controls.Count)
+                Dim list = CType(Member(screen, If(screen Is paymentsPanel, "PaymentListPanel", If(screen Is terminalsPanel, "TerminalListPanel", "PosListPanel"))), Control)
+                Assert.Equal(8, list.Controls.Count)
                 Assert.All(list.Controls.Cast(Of Control)(), Sub(entry) Assert.InRange(entry.Bottom, entry.Height, list.ClientSize.Height))
+                ' More entries than fit: the scroll bar is there from the start and reaches the last.
+                Dim scroll = CType(Member(screen, "ScrollPanel"), Panel)
+                Assert.True(scroll.VerticalScroll.Visible)
+                Dim last = list.Controls(7)
+                scroll.AutoScrollPosition = New Drawing.Point(0, list.Height)
+                Application.DoEvents()
+                Assert.InRange(scroll.PointToClient(last.PointToScreen(Drawing.Point.Empty)).Y + last.Height, last.Height, scroll.ClientSize.Height)
             Next
         End Using
     End Sub
