@@ -231,7 +231,7 @@ Public Class SettingsManager : Implements ISettingsManager
         Dim _configuration As System.Configuration.Configuration = ConfigurationManager.OpenExeConfiguration(System.Configuration.ConfigurationUserLevel.None)
         Dim posSection As POSConfiguration = CType(_configuration.SectionGroups("PaymentManagerConfiguration").Sections("POSConfiguration"), POSConfiguration)
         posSection.PosCollection.DeletePOSRoute(posIPAddress)
-        _configuration.Save(ConfigurationSaveMode.Modified)
+        _configuration.Save(ConfigurationSaveMode.Modified, True)
         ConfigurationManager.RefreshSection("PosSettings")
         Thread.Sleep(1000)
         If restart Then

@@ -1,4 +1,6 @@
 Imports System.Threading
+Imports PaymentManagerContracts
+Imports PaymentManagerCore
 
 ''' <summary>
 ''' Till jobs over TCP, against the Processor as the service starts it. The till is the configured
@@ -99,6 +101,17 @@ Public Class TillTests
             Dim replies = Device.Converse(Till, 3000, PaymentManagerTests.BRecord("TABLE 4"), "BILLINFO")
             Assert.Equal("", replies(0))
             Assert.StartsWith("BILLINFO,1,", replies(1))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheOnlyConfiguredTillIsEdited()
+        Using service As New ServiceDomain(Function(c) c.Replace("<POSRoute Description=""TEXT TILL"" PosType=""TEXT"" Wildcard=""TT"" PEDIPAddress=""127.0.0.3"" />", ""))
+            Dim till = Utilities.XmlDeserializeObject(Of List(Of Pos))(CStr(service.Runner.Api("GetPos"))).OfType(Of SocketPOS)().Single()
+            Dim edited As New SocketPOS With {.IPAddress = till.IPAddress, .PortNumber = till.PortNumber, .Description = "TILL ONE", .PEDIPAddress = till.PEDIPAddress, .POSType = POSRouteType.SOCKET}
+            Assert.True(CBool(service.Runner.Api("UpdateSocketPos", Utilities.XmlSerializeObject(till), Utilities.XmlSerializeObject(edited))))
+            Assert.Contains("Description=""TILL ONE""", File.ReadAllText(ServiceDomain.ConfigFile))
+            Assert.Contains("<Description>TILL ONE</Description>", CStr(service.Runner.Api("GetPos")))
         End Using
     End Sub
 End Class
