@@ -47,10 +47,6 @@ Public Enum MessageType
 
     [RESULT]
 
-    LOGON
-
-    LOGOFF
-
 End Enum
 
 '''<summary>

@@ -90,7 +90,13 @@ Public Class PaymentManagerService
         smb.HttpGetEnabled = True
         mServiceHost.Description.Behaviors.Add(smb)
 
-        mServiceHost.Open()
+        Try
+            mServiceHost.Open()
+        Catch ex As Exception
+            ' OnStop is not called after a failed start, so the processor started above stops here.
+            mProcessor.Stop(True)
+            Throw
+        End Try
 
     End Sub
 
@@ -115,11 +121,11 @@ Public Class PaymentManagerService
     End Sub
 
     ''' <summary>
-    ''' A Shutdown raised by the processor tears down the web service and the processor through
-    ''' the same path as a stop request.
+    ''' A Shutdown raised by the processor stops the service as a stop request does, so the
+    ''' service manager is told and OnStop tears down the web service and the processor.
     ''' </summary>
     Private Sub ShutdownEventHandler()
-        OnStop()
+        Me.Stop()
     End Sub
 
 End Class

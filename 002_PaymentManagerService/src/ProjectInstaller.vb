@@ -24,6 +24,7 @@ Public Class ProjectInstaller
         ' skipped.
         If serviceController IsNot Nothing AndAlso serviceController.Status <> ServiceControllerStatus.Stopped AndAlso serviceController.Status <> ServiceControllerStatus.StopPending Then
             serviceController.Stop()
+            serviceController.WaitForStatus(ServiceControllerStatus.Stopped)
         End If
     End Sub
 
@@ -33,6 +34,7 @@ Public Class ProjectInstaller
         Dim serviceController As ServiceController = ServiceController.GetServices().Where(Function(s) s.ServiceName = ServiceInstaller1.ServiceName).FirstOrDefault()
         If serviceController IsNot Nothing AndAlso serviceController.Status <> ServiceControllerStatus.Stopped AndAlso serviceController.Status <> ServiceControllerStatus.StopPending Then
             serviceController.Stop()
+            serviceController.WaitForStatus(ServiceControllerStatus.Stopped)
         End If
     End Sub
 

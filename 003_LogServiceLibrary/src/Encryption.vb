@@ -51,7 +51,7 @@ Public Class Encryption
     Public Function EncryptString(data As String) As String
         Try
             If data IsNot Nothing AndAlso data IsNot String.Empty Then
-                Dim buffer As Byte() = System.Text.Encoding.ASCII.GetBytes(data)
+                Dim buffer As Byte() = System.Text.Encoding.UTF8.GetBytes(data)
                 Return Convert.ToBase64String(_mSymmetricAlgorithm.CreateEncryptor().TransformFinalBlock(buffer, 0, buffer.Length))
             Else
                 Throw New ArgumentException("No data to encrypt")
@@ -68,7 +68,7 @@ Public Class Encryption
         Try
             If data IsNot Nothing AndAlso data IsNot String.Empty Then
                 Dim buffer As Byte() = Convert.FromBase64String(data)
-                Return System.Text.Encoding.ASCII.GetString(_mSymmetricAlgorithm.CreateDecryptor().TransformFinalBlock(buffer, 0, buffer.Length))
+                Return System.Text.Encoding.UTF8.GetString(_mSymmetricAlgorithm.CreateDecryptor().TransformFinalBlock(buffer, 0, buffer.Length))
             Else
                 Throw New ArgumentException("Nothing to decrypt")
             End If

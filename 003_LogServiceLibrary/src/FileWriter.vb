@@ -62,7 +62,7 @@ Public Class FileWriter
             ' Nothing is written until StartWriter has opened a file; entries logged before that
             ' are dropped.
             If Not _mStreamWriter Is Nothing Then
-                SyncLock _mStreamWriter
+                SyncLock Me
                     ' The stamp changes on the hour. An entry at 14:59 gives a stamp ending in
                     ' "-14", and the first entry at 15:00 gives "-15", which reopens the file.
                     Dim mCurrentDate As String = Format(DateTime.Now, "ddMMyy-HH")
@@ -195,11 +195,11 @@ Public Class FileWriter
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         If Not disposedValue Then
             If disposing Then
-                If _mFileStream IsNot Nothing Then
-                    _mFileStream.Dispose()
-                End If
                 If _mStreamWriter IsNot Nothing Then
                     _mStreamWriter.Dispose()
+                End If
+                If _mFileStream IsNot Nothing Then
+                    _mFileStream.Dispose()
                 End If
             End If
         End If

@@ -74,7 +74,7 @@ Public Class LogManager
                 End With
                 Dim e As New LogEventArgs With {.LogEntry = mLogEntry}
                 RaiseEvent Log(Me, e)
-            ElseIf IsInRegExList(logEntry.LogText) Then
+            ElseIf logEntry.LogText IsNot Nothing AndAlso IsInRegExList(logEntry.LogText) Then
                 'filtered for every writer
                 With mLogEntry
                     .SourceVersion = _mSourceVersion
@@ -166,13 +166,15 @@ Public Class LogManager
     End Sub
 
     Private Function IsInRegExList(logtext As String) As Boolean
-        For Each tempReg As String In _mRegularExpressionList
-            'create regex - slow
-            Dim tempregex As New Regex(tempReg)
-            If tempregex.IsMatch(logtext) Then
-                Return True
-            End If
-        Next
+        SyncLock _mRegularExpressionList
+            For Each tempReg As String In _mRegularExpressionList
+                'create regex - slow
+                Dim tempregex As New Regex(tempReg)
+                If tempregex.IsMatch(logtext) Then
+                    Return True
+                End If
+            Next
+        End SyncLock
         Return False
     End Function
 #End Region

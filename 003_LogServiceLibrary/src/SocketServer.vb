@@ -273,7 +273,7 @@ Public Class SocketServer
                 End SyncLock
 
                 'Notify interested parties
-                RaiseEvent ClientDisconnected(Me, Nothing)
+                RaiseEvent ClientDisconnected(Me, New ClientDisconnectedEventArgs With {.Client = client})
             End If
         Catch ex As Exception
             'Eat the exception

@@ -20,10 +20,13 @@ Public Class B_MessageProcessor
         mPaymentManager = paymentManager
         mTerminalManager = terminalManager
         mLogger = logger
-        mResponse.PaymentReference = mMessage.RequestContents(22).Trim()
-        If mResponse.PaymentReference.Length > 20 Then
-            'build response too
-            SetResponse(-30)
+        ' A request too short to hold a reference is left to ValidateLength.
+        If mMessage.RequestContents.Length > 22 Then
+            mResponse.PaymentReference = mMessage.RequestContents(22).Trim()
+            If mResponse.PaymentReference.Length > 20 Then
+                'build response too
+                SetResponse(-30)
+            End If
         End If
     End Sub
 
@@ -78,8 +81,8 @@ Public Class B_MessageProcessor
                     BuildException(-98, "ERROR PROCESSING BILL")
                     Exit Select
                 Case -30
-                    BuildException(-30, "UNSPECIFIED ERROR : INVALID LENGTH REFERENCE SHOULD ONLY BE 20 OR LESS CHARACTERS ")
                     mLogger.WriteLog("INVALID LENGTH REFERENCE SHOULD ONLY BE 20 OR LESS CHARACTERS", 0, LogLevelType.Info)
+                    BuildException(-30, "UNSPECIFIED ERROR : INVALID LENGTH REFERENCE SHOULD ONLY BE 20 OR LESS CHARACTERS ")
                     Exit Select
                 Case Else
                     If LegacyMode = False Then
@@ -99,7 +102,9 @@ Public Class B_MessageProcessor
         'Process T (B) Message, this involves sending to terminal or? if its a digital or POS payment
         If mMessage.MessageType = MessageType.T Or mMessage.Payment.TerminalIP <> "" Then
             mLogger.WriteLog("Sending payment : " & mMessage.Payment.Reference & " to terminal : " & mMessage.Payment.TerminalIP, 0, LogLevelType.Info)
-            mTerminalManager.ListOfPaymentsToSend.Add(mMessage.Payment)
+            SyncLock mTerminalManager.ListOfPaymentsToSend
+                mTerminalManager.ListOfPaymentsToSend.Add(mMessage.Payment)
+            End SyncLock
         End If
         If mMessage.MessageType = MessageType.B And mMessage.Payment.TerminalIP <> "" Then
 
@@ -132,7 +137,8 @@ Public Class B_MessageProcessor
             .TerminateLoop = terminateLoop
             .PaymentReference = mMessage.RequestContents(22).Trim()
             .TransactionValue = Format(CDec(mMessage.RequestContents(10)), "0.00").Trim()
-            .CashbackValue = CDec((mMessage.RequestContents(11).Trim()))
+            ' The payment's cash-back, which is zero when the field is empty.
+            .CashbackValue = mMessage.Payment.CashBack
         End With
 
         mMessage.Response = response.Value

@@ -7,6 +7,7 @@ Imports PaymentManagerContracts
 ''' </summary>
 Public Class BaseSettings
     Public Overrides Function Equals(obj As Object) As Boolean
+        If obj Is Nothing Then Return False
         Dim properties = Me.GetType().GetProperties()
         Dim otherProperties = obj.GetType().GetProperties()
 
@@ -17,8 +18,8 @@ Public Class BaseSettings
                 If [otherProperties](i).Name = properties(j).Name Then
                     ' Strings compare without regard to case. Other values use the late-bound =
                     ' operator.
-                    If [otherProperties](i).GetValue(obj, Nothing).[GetType]() Is GetType(String) Then
-                        If Not [otherProperties](i).GetValue(obj, Nothing).ToString().ToLowerInvariant() = properties(j).GetValue(Me, Nothing).ToString().ToLowerInvariant() Then
+                    If TypeOf [otherProperties](i).GetValue(obj, Nothing) Is String Then
+                        If Not [otherProperties](i).GetValue(obj, Nothing).ToString().ToLowerInvariant() = CStr(properties(j).GetValue(Me, Nothing))?.ToLowerInvariant() Then
                             Return False
                         End If
                     ElseIf Not [otherProperties](i).GetValue(obj, Nothing) = properties(j).GetValue(Me, Nothing) Then

@@ -40,9 +40,9 @@ Public Class Generic_MessageProcessor
     ''' </summary>
     Private Sub SetErrorMessage()
         Select Case mMessage.MessageType
-            Case MessageType.LOGON
+            Case MessageType.O
                 mErrorMessage = "-77,1,,,,,,,,,,,,,,,LOGON UNSUCCESSFUL,,,"
-            Case MessageType.LOGOFF
+            Case MessageType.L2
                 mErrorMessage = "-77,1,,,,,,,,,,,,,,,LOGOFF UNSUCCESSFUL,,,"
             Case MessageType.REQINFO
                 mErrorMessage = "-77,1,,,,,,,,,,,,,,,REQINFO UNSUCCESSFUL,,,"

@@ -33,7 +33,7 @@ Public Class Message
 
     Public Property ResponseContents As String() Implements IMessage.ResponseContents
         Get
-            Return Me.Request.Split(",")
+            Return Me.Response.Split(",")
         End Get
         Set(ByVal value As String())
             Me.Response = BuildMessage(value)

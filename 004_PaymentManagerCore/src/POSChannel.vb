@@ -104,7 +104,7 @@ Public MustInherit Class POSChannel
                 Case MessageType.WAITER
                     mMessage.MessageProcessor = New POS_Waiter_MessageProcessor(mPOS, mMessage, mTerminalManager)
                 Case Else
-                    Throw New ValidationException("-98,1,,,,,,,,,,,,,,,,UNKNOWN MESSAGE,,,")
+                    Throw New ValidationException("-98,1,,,,,,,,,,,,,,,,UNKNOWN MESSAGE,,," + vbNewLine)
             End Select
 
             ' process message with the assigned message processor

@@ -50,27 +50,33 @@ Public Class PaymentManager
         Try
             If File.Exists(Path.GetTempPath & "\PaymentManager.temp") = True Then
                 mLogger.WriteLog("Reading payments from file : " & Path.GetTempPath & "PaymentManager.temp", 0, LogLevelType.Info)
-                Using reader As StreamReader = New StreamReader(Path.GetTempPath & "PaymentManager.temp")
-                    ' The first line of the file is always the write time, which Stop puts there.
-                    ' The rest of the file is the XML list.
-                    Dim lastDateWritten As Date = CDate(reader.ReadLine)
-                    ' Saved payments are reloaded only if the file was written less than 15
-                    ' minutes ago. A file written at 10:00 is read on a start at 10:14 and ignored
-                    ' on a start at 10:16.
-                    If lastDateWritten.AddMinutes(15) > DateTime.Now Then 'if less than 15 minutes then read in the payments
-                        Dim paymentList As List(Of Payment) = Utilities.XmlDeserializeObject(Of List(Of Payment))(reader.ReadToEnd)
-                        If paymentList IsNot Nothing AndAlso paymentList.Count > 0 Then
-                            For Each payment As Payment In paymentList
-                                ' Restored payments skip the reference check. Each one still
-                                ' raises NewPayment and gets its update handler attached.
-                                Me.AddPayment(payment, False)
-                            Next
-                            ' The id handed to ResetValue comes from the last payment in the
-                            ' restored list, so the saved order decides it.
-                            PaymentId.ResetValue(mPayments.Item(mPayments.Count - 1).Id)
+                ' A save file that cannot be read is logged and skipped, so the removal worker still
+                ' starts.
+                Try
+                    Using reader As StreamReader = New StreamReader(Path.GetTempPath & "PaymentManager.temp")
+                        ' The first line of the file is always the write time, which Stop puts there.
+                        ' The rest of the file is the XML list.
+                        Dim lastDateWritten As Date = CDate(reader.ReadLine)
+                        ' Saved payments are reloaded only if the file was written less than 15
+                        ' minutes ago. A file written at 10:00 is read on a start at 10:14 and ignored
+                        ' on a start at 10:16.
+                        If lastDateWritten.AddMinutes(15) > DateTime.Now Then 'if less than 15 minutes then read in the payments
+                            Dim paymentList As List(Of Payment) = Utilities.XmlDeserializeObject(Of List(Of Payment))(reader.ReadToEnd)
+                            If paymentList IsNot Nothing AndAlso paymentList.Count > 0 Then
+                                For Each payment As Payment In paymentList
+                                    ' Restored payments skip the reference check. Each one still
+                                    ' raises NewPayment and gets its update handler attached.
+                                    Me.AddPayment(payment, False)
+                                Next
+                                ' The id handed to ResetValue comes from the last payment in the
+                                ' restored list, so the saved order decides it.
+                                PaymentId.ResetValue(mPayments.Item(mPayments.Count - 1).Id)
+                            End If
                         End If
-                    End If
-                End Using
+                    End Using
+                Catch ex As Exception
+                    mLogger.WriteExceptionLog("Payments could not be read from file : " & ex.Message)
+                End Try
             End If
             'set up removal worker (lowest priority - background worker)
             Dim removalThread As New Thread(AddressOf ProcessRemovalQueue)
@@ -507,16 +513,18 @@ Public Class PaymentManager
     ''' <returns>TRUE - locked, FALSE - not locked</returns>
     ''' <remarks></remarks>
     Public Function LockPayment(ByVal id As Decimal, ByVal lockedBy As String) As Boolean Implements IPaymentManager.LockPayment
-        For Each payment As IPayment In mPayments
-            ' Only a payment that is not already LOCKED can be locked. A second terminal asking
-            ' for the same id gets False.
-            If payment.Id = id AndAlso (payment.Status = PaymentStatus.WAITING Or payment.Status = PaymentStatus.APPROVED Or payment.Status = PaymentStatus.OUTSTANDING_ON_AO Or payment.Status = PaymentStatus.PART_PAID) Then
-                payment.Status = PaymentStatus.LOCKED
-                payment.LockedBy = lockedBy
-                Me.mLogger.WriteLog("Payment id " & payment.Id & " has been locked by " & payment.LockedBy, 0, LogLevelType.Info)
-                Return True 'locked
-            End If
-        Next
+        SyncLock Me.mPayments
+            For Each payment As IPayment In mPayments
+                ' Only a payment that is not already LOCKED can be locked. A second terminal asking
+                ' for the same id gets False.
+                If payment.Id = id AndAlso (payment.Status = PaymentStatus.WAITING Or payment.Status = PaymentStatus.APPROVED Or payment.Status = PaymentStatus.OUTSTANDING_ON_AO Or payment.Status = PaymentStatus.PART_PAID) Then
+                    payment.Status = PaymentStatus.LOCKED
+                    payment.LockedBy = lockedBy
+                    Me.mLogger.WriteLog("Payment id " & payment.Id & " has been locked by " & payment.LockedBy, 0, LogLevelType.Info)
+                    Return True 'locked
+                End If
+            Next
+        End SyncLock
         Return False
     End Function
     ''' <summary>
@@ -645,21 +653,23 @@ Public Class PaymentManager
                     Thread.Sleep(60000) 'remove after 1 minutes
                 End If
                 Dim found As Boolean = False
-                For Each pay As IPayment In mPayments
-                    If pay.Id = payment.Id Then
-                        found = True
-                        ' Exit For follows, so the list is not enumerated again after this Remove.
-                        mPayments.Remove(pay)
-                        mPaymentRemovalQueue.RemoveAt(0) 'remove from queue
-                        RaiseEvent PaymentDeleted(Me, New PaymentDeletedEventArgs With {.PaymentId = payment.Id})
-                        RemoveHandler payment.PaymentUpdated, AddressOf PaymentUpdatedHandler
-                        Me.mLogger.WriteLog("Payment id " & payment.Id & " has been removed", 0, LogLevelType.Info)
-                        Exit For
-                    End If
-                Next
-                ' The entry is dequeued even when its payment has already left the list, so a
-                ' missing id cannot block the queue.
-                If Not found Then mPaymentRemovalQueue.RemoveAt(0) 'already gone from the list
+                SyncLock Me.mPayments
+                    For Each pay As IPayment In mPayments
+                        If pay.Id = payment.Id Then
+                            found = True
+                            ' Exit For follows, so the list is not enumerated again after this Remove.
+                            mPayments.Remove(pay)
+                            mPaymentRemovalQueue.RemoveAt(0) 'remove from queue
+                            RaiseEvent PaymentDeleted(Me, New PaymentDeletedEventArgs With {.PaymentId = payment.Id})
+                            RemoveHandler payment.PaymentUpdated, AddressOf PaymentUpdatedHandler
+                            Me.mLogger.WriteLog("Payment id " & payment.Id & " has been removed", 0, LogLevelType.Info)
+                            Exit For
+                        End If
+                    Next
+                    ' The entry is dequeued even when its payment has already left the list, so a
+                    ' missing id cannot block the queue.
+                    If Not found Then mPaymentRemovalQueue.RemoveAt(0) 'already gone from the list
+                End SyncLock
             End If
             ' With this sleep, at most one payment is removed per second.
             Thread.Sleep(1000) 'sleep

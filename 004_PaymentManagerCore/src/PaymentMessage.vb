@@ -87,11 +87,11 @@ Public Class PaymentMessage
             End If
         End If
 
-        If CashBack < 0 Then
+        If CashBack.Trim <> "" AndAlso CashBack < 0 Then
             Throw New ValidationException("-41,1," & TransactionValue & "," & CashBack & ",,,,,,,,,,,,,,Cash-back value bad or missing,,,")
         End If
 
-        If MessageType = MessageType.B AndAlso CashBack <> "" Then
+        If MessageType = MessageType.B AndAlso CashBack.Trim <> "" Then
             If CashBack > 0 Then
                 Throw New ValidationException("-41,1," & TransactionValue & "," & CashBack & ",,,,,,,,,,,,,,Cash-back value bad or missing,,,")
             End If

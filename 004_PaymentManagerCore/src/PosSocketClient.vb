@@ -23,7 +23,7 @@ Public Class PosSocketClient
     End Sub
 
     ''' <summary>
-    ''' Receive callback. It re-arms itself after each read. A missing connection, short read or
+    ''' Receive callback. It re-arms itself after each read. A missing connection, empty read or
     ''' exception raises ClientDisconnected instead.
     ''' </summary>
     Protected Overrides Sub StartReceive(ByVal ar As System.IAsyncResult)
@@ -46,8 +46,8 @@ Public Class PosSocketClient
             SyncLock Socket
                 DataRead = Socket.EndReceive(ar)
             End SyncLock
-            ' A read of 0 or 1 byte takes the disconnect branch.
-            If DataRead > 1 Then
+            ' A read of 0 bytes takes the disconnect branch.
+            If DataRead > 0 Then
                 ReDim Buffer1(DataRead)
                 ' Buffer1 now refers to the shared receive buffer. Only the first DataRead bytes
                 ' are decoded.

@@ -245,10 +245,10 @@ Public Class Result_MessageProcessor
         If Not message Is Nothing AndAlso message IsNot String.Empty AndAlso Not client Is Nothing Then
             If client.ClientType = ClientType.Socket Then
                 Dim posSocketClient As ISocketClient = TryCast(client, ISocketClient)
-                posSocketClient.Send(message, True, False)
+                Return posSocketClient.Send(message, True, False)
             Else
                 Dim posTextClient As ITextClient = TryCast(client, ITextClient)
-                posTextClient.Send(message)
+                Return posTextClient.Send(message)
             End If
         End If
         Return False   ' default

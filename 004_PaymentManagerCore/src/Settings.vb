@@ -121,7 +121,7 @@ Public Class Settings
     Public Overrides Function Equals(obj As Object) As Boolean
         Dim other = TryCast(obj, Settings)
 
-        If other IsNot Nothing AndAlso LogPath.ToLowerInvariant() = other.LogPath.ToLowerInvariant() AndAlso _
+        If other IsNot Nothing AndAlso LogPath?.ToLowerInvariant() = other.LogPath?.ToLowerInvariant() AndAlso _
             Me.CloseBillSettings.Equals(other.CloseBillSettings) AndAlso _
             Me.EntrypointSettings.Equals(other.EntrypointSettings) AndAlso _
             Me.TextSettings.Equals(other.TextSettings) AndAlso _

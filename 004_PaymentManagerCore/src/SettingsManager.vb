@@ -101,12 +101,12 @@ Public Class SettingsManager : Implements ISettingsManager
             ' Modified mode writes only the properties changed above. RefreshSection drops a
             ' cached section so the next read through ConfigurationManager reloads it from disk.
             _configuration.Save(ConfigurationSaveMode.Modified)
-            ConfigurationManager.RefreshSection("CloseBillConfiguration")
-            ConfigurationManager.RefreshSection("VATConfiguration")
-            ConfigurationManager.RefreshSection("WaiterConfiguration")
-            ConfigurationManager.RefreshSection("EntryPointConfiguration")
-            ConfigurationManager.RefreshSection("TextConfiguration")
-            ConfigurationManager.RefreshSection("FileSettings")
+            ConfigurationManager.RefreshSection("PaymentManagerConfiguration/CloseBillConfiguration")
+            ConfigurationManager.RefreshSection("PaymentManagerConfiguration/VATConfiguration")
+            ConfigurationManager.RefreshSection("PaymentManagerConfiguration/WaiterValidationConfiguration")
+            ConfigurationManager.RefreshSection("PaymentManagerConfiguration/EntryPointConfiguration")
+            ConfigurationManager.RefreshSection("PaymentManagerConfiguration/TextConfiguration")
+            ConfigurationManager.RefreshSection("LogWriterConfig/FileSettings")
             mProgressPercentage = 40
             Thread.Sleep(1000)
             ' The handler is attached only around Restart. This routes the processor's progress
@@ -179,7 +179,7 @@ Public Class SettingsManager : Implements ISettingsManager
             End If
             ' The second argument forces all sections to be written even if unchanged.
             _configuration.Save(ConfigurationSaveMode.Modified, True)
-            ConfigurationManager.RefreshSection("POSConfiguration")
+            ConfigurationManager.RefreshSection("PaymentManagerConfiguration/POSConfiguration")
             Thread.Sleep(1000)
             ' The Update methods pass True here so that one restart follows both the delete and
             ' the add.
@@ -212,7 +212,7 @@ Public Class SettingsManager : Implements ISettingsManager
                 Return False
             End If
             _configuration.Save(ConfigurationSaveMode.Modified, True)
-            ConfigurationManager.RefreshSection("POSConfiguration")
+            ConfigurationManager.RefreshSection("PaymentManagerConfiguration/POSConfiguration")
             Thread.Sleep(1000)
             If restart Then
                 mProcessor.Restart()
@@ -232,7 +232,7 @@ Public Class SettingsManager : Implements ISettingsManager
         Dim posSection As POSConfiguration = CType(_configuration.SectionGroups("PaymentManagerConfiguration").Sections("POSConfiguration"), POSConfiguration)
         posSection.PosCollection.DeletePOSRoute(posIPAddress)
         _configuration.Save(ConfigurationSaveMode.Modified, True)
-        ConfigurationManager.RefreshSection("PosSettings")
+        ConfigurationManager.RefreshSection("PaymentManagerConfiguration/POSConfiguration")
         Thread.Sleep(1000)
         If restart Then
             mProcessor.Restart()

@@ -67,7 +67,7 @@ Public MustInherit Class SocketClient
 
     Public ReadOnly Property Connected() As Boolean Implements ISocketClient.Connected
         Get
-            Return mSocket.Connected
+            Return mSocket IsNot Nothing AndAlso mSocket.Connected
         End Get
     End Property
 
@@ -129,9 +129,9 @@ Public MustInherit Class SocketClient
 
 
     ''' <summary>
-    ''' Reuses a connected socket unless forceNewSocket is set. A socket is created only when none
-    ''' exists or when one is forced. The connection goes to DefaultPortNumber, not
-    ''' IncomingPortNumber. Any failure, including an unparsable IPAddress, returns False instead of
+    ''' Reuses a connected socket unless forceNewSocket is set. A socket is created when none
+    ''' exists, when the old one is no longer connected, or when one is forced. The connection goes
+    ''' to DefaultPortNumber, not IncomingPortNumber. Any failure, including an unparsable IPAddress, returns False instead of
     ''' throwing.
     ''' </summary>
     Protected Function Connect(Optional ByVal forceNewSocket As Boolean = False) As Boolean
@@ -140,7 +140,7 @@ Public MustInherit Class SocketClient
                 Return True
             Else
 
-                If mSocket Is Nothing Or forceNewSocket Then
+                If mSocket Is Nothing OrElse Not mSocket.Connected OrElse forceNewSocket Then
                     mSocket = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
                 End If
 
@@ -195,6 +195,8 @@ Public MustInherit Class SocketClient
                 mSocket.Send(data)
 
                 Me.LastSent = Encoding.UTF8.GetString(data)
+            Else
+                Return False
             End If
 
             If receive Then mSocket.BeginReceive(mBuffer, 0, 4096, SocketFlags.None, _

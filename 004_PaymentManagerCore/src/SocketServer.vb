@@ -86,7 +86,6 @@ Public Class SocketServer
                 ' Stopping the listener makes the blocking AcceptSocket throw. That exception is
                 ' logged, and the loop then exits because the status is no longer Started.
                 mListener.Stop()
-                mListener = Nothing
             End If
         Catch ex As Exception
             mLogger.WriteLog("StopServer : " & ex.Message, 1, LogLevelType.Error)
@@ -124,9 +123,8 @@ Public Class SocketServer
 
                 End While
             Catch ex As Exception
+                ' Nothing on the listener thread could catch a rethrow, so the failure is logged.
                 mLogger.WriteLog("Unable to start listening : " & ex.Message, 0, LogLevelType.Normal)
-                ' This rethrow happens on the listener thread, where nothing catches it.
-                Throw
             End Try
         Finally
             If socket IsNot Nothing Then

@@ -102,6 +102,8 @@ Public Class Terminal
             Me.IPAddress = client.IPAddress
             Me.PortNumber = client.IncomingPortNumber
             mPaymentManager = paymentManager
+            AddHandler mClient.MessageReceived, AddressOf MessageReceivedEventHandler
+            AddHandler mClient.ClientDisconnected, AddressOf ClientDisconnectedEventHandler
         Else
             Throw New ArgumentException("Invalid client object")
         End If
@@ -118,9 +120,12 @@ Public Class Terminal
         Me.Status = TerminalStatus.CONNECTED
         Thread.Sleep(5000)
         RaiseEvent TerminalDisconnected(Me, New TerminalDisconnectedEventArgs With {.IPAddress = Me.IPAddress})
-        ' Handlers are detached only after TerminalDisconnected has been raised.
-        RemoveHandler mClient.MessageReceived, AddressOf MessageReceivedEventHandler
-        RemoveHandler Client.ClientDisconnected, AddressOf ClientDisconnectedEventHandler
+        ' Handlers are detached only after TerminalDisconnected has been raised. A client already
+        ' gone has had them detached on its disconnect.
+        If mClient IsNot Nothing Then
+            RemoveHandler mClient.MessageReceived, AddressOf MessageReceivedEventHandler
+            RemoveHandler Client.ClientDisconnected, AddressOf ClientDisconnectedEventHandler
+        End If
     End Sub
 
 
@@ -128,8 +133,9 @@ Public Class Terminal
         ' The setter already raises TerminalDisconnected. StatusUpdated below reports Disconnected
         ' as a separate event.
         Me.Status = TerminalStatus.Disconnected
-        RemoveHandler mClient.MessageReceived, AddressOf MessageReceivedEventHandler
-        RemoveHandler Client.ClientDisconnected, AddressOf ClientDisconnectedEventHandler
+        ' The handlers are on the client that raised this, which a message may have replaced.
+        RemoveHandler CType(sender, ITerminalSocketClient).MessageReceived, AddressOf MessageReceivedEventHandler
+        RemoveHandler CType(sender, ITerminalSocketClient).ClientDisconnected, AddressOf ClientDisconnectedEventHandler
         ' Cleared only after both handlers are removed from the old client.
         Client = Nothing
         RaiseEvent StatusUpdated(Me, New TerminalStatusUpdatedEventArgs With {.Status = TerminalStatus.Disconnected})

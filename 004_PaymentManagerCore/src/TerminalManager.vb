@@ -367,7 +367,9 @@ Public Class TerminalManager
                             SendResultToPOS(p, t.Client.LastReceived)
                             ' GetNextPaymentToSend only ever returns item 0, so RemoveAt(0) drops
                             ' p itself.
-                            ListOfPaymentsToSend.RemoveAt(0)
+                            SyncLock ListOfPaymentsToSend
+                                ListOfPaymentsToSend.RemoveAt(0)
+                            End SyncLock
 
                             'Update payment status
                             p.Status = PaymentManagerContracts.PaymentStatus.Processed
@@ -381,10 +383,12 @@ Public Class TerminalManager
 
                             'If send is not sucessful (i.e. cannot send or cannot get response)
                             'Move the payment to the end of the list
-                            ListOfPaymentsToSend.RemoveAt(0)
-                            ' Moving a failed payment to the back lets others run first. A payment
-                            ' whose terminal never answers keeps cycling through the queue.
-                            ListOfPaymentsToSend.Add(p)
+                            SyncLock ListOfPaymentsToSend
+                                ListOfPaymentsToSend.RemoveAt(0)
+                                ' Moving a failed payment to the back lets others run first. A payment
+                                ' whose terminal never answers keeps cycling through the queue.
+                                ListOfPaymentsToSend.Add(p)
+                            End SyncLock
 
                         End If
 
@@ -397,8 +401,10 @@ Public Class TerminalManager
 
                         'If send is not sucessful (i.e. cannot send or cannot get response)
                         'Move the payment to the end of the list
-                        ListOfPaymentsToSend.RemoveAt(0)
-                        ListOfPaymentsToSend.Add(p)
+                        SyncLock ListOfPaymentsToSend
+                            ListOfPaymentsToSend.RemoveAt(0)
+                            ListOfPaymentsToSend.Add(p)
+                        End SyncLock
 
                     End If
 
@@ -411,8 +417,10 @@ Public Class TerminalManager
 
                     'Failed to send to terminal - connection problems
                     'Move the payment to the end of the list so we will try to send it again
-                    ListOfPaymentsToSend.RemoveAt(0)
-                    ListOfPaymentsToSend.Add(p)
+                    SyncLock ListOfPaymentsToSend
+                        ListOfPaymentsToSend.RemoveAt(0)
+                        ListOfPaymentsToSend.Add(p)
+                    End SyncLock
                 End If
 
             End If

@@ -6,7 +6,6 @@ Imports System.Threading
 Public Class TerminalMessageProcessor
     Implements ITerminalChannel
 
-    Private mMessage As Message
     Private mPaymentManager As IPaymentManager
     Private mTerminal As ITerminal
     Private mLogger As ILogger
@@ -21,55 +20,54 @@ Public Class TerminalMessageProcessor
 
 
     Public Sub ProcessMessage(ByVal message As PaymentManagerContracts.IMessage) Implements PaymentManagerContracts.ITerminalChannel.ProcessMessage
-        ' The message is kept in a field rather than passed to the thread, so a processor handles
-        ' one message at a time.
-        mMessage = CType(message, Message)
+        ' Each thread gets its own message, so messages in quick succession do not share a field.
         Dim messageThread As New Thread(AddressOf Work)
         ' As a background thread, it does not keep the process alive at shutdown.
         messageThread.IsBackground = True
         messageThread.Priority = ThreadPriority.Lowest
-        messageThread.Start()
+        messageThread.Start(message)
     End Sub
 
-    Private Sub Work()
+    Private Sub Work(ByVal state As Object)
+        Dim message As Message = CType(state, Message)
         Try
-            Select Case mMessage.MessageType
+            Select Case message.MessageType
                 Case MessageType.CloseBill
                     ' The terminal goes Idle once the handler is built, before its ProcessMessage
                     ' runs. GetVAT and Result do the same.
-                    mMessage.MessageProcessor = New CloseBill_MessageProcessor(mLogger, mMessage, mTerminal, mPaymentManager)
+                    message.MessageProcessor = New CloseBill_MessageProcessor(mLogger, message, mTerminal, mPaymentManager)
                     ' FIXED: Temporary Fix - Close Bill message does not seem to receive final response.
                     mTerminal.Status = TerminalStatus.CONNECTED
                 Case MessageType.BILLLIST
-                    mMessage.MessageProcessor = New BillList_MessageProcessor(mMessage, mLogger, mPaymentManager, mTerminal)
+                    message.MessageProcessor = New BillList_MessageProcessor(message, mLogger, mPaymentManager, mTerminal)
                 Case MessageType.GetBill
-                    mMessage.MessageProcessor = New GetBill_MessageProcessor(mMessage, mLogger, mPaymentManager, mTerminal)
+                    message.MessageProcessor = New GetBill_MessageProcessor(message, mLogger, mPaymentManager, mTerminal)
                 Case MessageType.PrintBill
-                    mMessage.MessageProcessor = New PrintBill_MessageProcessor(mMessage, mPaymentManager, mTerminal)
+                    message.MessageProcessor = New PrintBill_MessageProcessor(message, mPaymentManager, mTerminal)
                 Case MessageType.GetPrintBill
-                    mMessage.MessageProcessor = New GetPrintBill_MessageProcessor(mMessage, mLogger, mPaymentManager, mTerminal)
+                    message.MessageProcessor = New GetPrintBill_MessageProcessor(message, mLogger, mPaymentManager, mTerminal)
                 Case MessageType.GetVAT
-                    mMessage.MessageProcessor = New GetVat_MessageProcessor(mLogger, mMessage, mTerminal, mPaymentManager, mSettings)
+                    message.MessageProcessor = New GetVat_MessageProcessor(mLogger, message, mTerminal, mPaymentManager, mSettings)
                     ' FIXED: Temporary Fix - Close Bill message does not seem to receive final response.
                     mTerminal.Status = TerminalStatus.CONNECTED
                 Case MessageType.Result
-                    mMessage.MessageProcessor = New Result_MessageProcessor(mLogger, mMessage, mTerminal, mPaymentManager)
+                    message.MessageProcessor = New Result_MessageProcessor(mLogger, message, mTerminal, mPaymentManager)
                     ' FIXED: Temporary Fix - Close Bill message does not seem to receive final response.
                     mTerminal.Status = TerminalStatus.CONNECTED
                 Case MessageType.Waiter
-                    mMessage.MessageProcessor = New Waiter_MessageProcessor(mMessage, mTerminal, mPaymentManager)
+                    message.MessageProcessor = New Waiter_MessageProcessor(message, mTerminal, mPaymentManager)
                 Case Else
                     ' No processor is assigned, so no handler runs and only this response is set.
-                    mMessage.Response = "ERROR,0099,UNKNOWN MESSAGE"
+                    message.Response = "ERROR,0099,UNKNOWN MESSAGE"
             End Select
 
-            If Not mMessage.MessageProcessor Is Nothing Then mMessage.MessageProcessor.ProcessMessage()
+            If Not message.MessageProcessor Is Nothing Then message.MessageProcessor.ProcessMessage()
 
         Catch ex As ValidationException
-            mMessage.Response = ex.Message
+            message.Response = ex.Message
+        Catch ex As Exception
+            mLogger.WriteExceptionLog("Error in terminal message : " + ex.Message)
         End Try
-        ' Released so the next message starts from an empty field.
-        mMessage = Nothing
     End Sub
 
 End Class

@@ -147,8 +147,7 @@ Public Class TerminalSocketClient
         mAckReceived = False
 
         ' When a message type is given, it is sent first as its own CRLF-terminated line. In this
-        ' overload only a failed type send returns False. Block and DONE send results do not
-        ' change the result.
+        ' overload a failed type, block or DONE send returns False.
         If messageType IsNot String.Empty Then
             If Send(messageType & vbCrLf, True, forceNewSocket) = False Then
                 Return False
@@ -188,14 +187,14 @@ Public Class TerminalSocketClient
                 Array.Copy(data, i, block, 0, size - 1)
                 i += size - 1
                 ' Send every block to the terminal socket
-                Send(System.Text.Encoding.Default.GetString(block), True, forceNewSocket)
+                If Send(System.Text.Encoding.Default.GetString(block), True, forceNewSocket) = False Then Return False
 
             Else
 
                 ' We have the last block to manage and the length of the block
                 ' is different from the size. So we create a last block overriding the block length
                 Array.Copy(data, i, block, 0, data.Length - i)
-                Send(System.Text.Encoding.Default.GetString(block), True, forceNewSocket)
+                If Send(System.Text.Encoding.Default.GetString(block), True, forceNewSocket) = False Then Return False
                 ' Sets i to data.Length, which ends the loop.
                 i += data.Length - i
 
@@ -207,9 +206,7 @@ Public Class TerminalSocketClient
         Logger.WriteLog("TX : " & Socket.RemoteEndPoint.ToString & " - " & message, 0, LogServiceLibrary.LogLevelType.Information)
 
         'Send a done message to the client
-        Send("DONE" & vbCrLf, False, False)
-
-        Return True
+        Return Send("DONE" & vbCrLf, False, False)
     End Function
 
     ''' <summary>
@@ -322,6 +319,7 @@ Public Class TerminalSocketClient
 
         If waitForAcknowledgement Then
             If CheckAcknowledgementStatus() = False Then
+                mWaitingResponse = False
                 Return False
             End If
         End If
@@ -329,6 +327,7 @@ Public Class TerminalSocketClient
         ' timeout is in seconds.
         response = CheckResponseStatus(timeout)
         If response = False Then
+            mWaitingResponse = False
             Return False
         End If
         Return True

@@ -78,8 +78,10 @@ Public Class TextClient
     Public Sub ProcessFile() Implements PaymentManagerContracts.ITextClient.ProcessFile
 
         mLogger.WriteLog("RX : " & Me.InputFileName & " message : " & Me.mMessage, 0, LogLevelType.Info)
-        RaiseEvent MessageReceived(Me, New PaymentManagerContracts.MessageReceivedEventArgs With {.Client = Me, .Message = mMessage, .InputFileName = Me.InputFileName})
-        System.IO.File.Delete(Me.InputFileName)
+        ' Kept here, because a handler that replies through Send replaces InputFileName.
+        Dim inputFileName As String = Me.InputFileName
+        RaiseEvent MessageReceived(Me, New PaymentManagerContracts.MessageReceivedEventArgs With {.Client = Me, .Message = mMessage, .InputFileName = inputFileName})
+        System.IO.File.Delete(inputFileName)
 
     End Sub
 

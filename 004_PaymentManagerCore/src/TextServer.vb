@@ -61,13 +61,14 @@ Public Class TextServer
             ' Background, so the thread doesn't keep the process alive.
             monitorThread.IsBackground = True
             monitorThread.Priority = ThreadPriority.Lowest
+            ' Set before the thread starts, since the monitor loop runs only while Started.
+            Me.mStatus = Status.Started
             monitorThread.Start()
 
 
         Catch ex As Exception
             Throw
         End Try
-        Me.mStatus = Status.Started
         Me.mLogger.WriteLog("Started the text server", 0, LogLevelType.Info)
     End Sub
 

@@ -69,8 +69,9 @@ Public Class MainForm
     End Sub
 
     Private Sub pnlMenu_Paint(sender As Object, e As PaintEventArgs) Handles pnlMenu.Paint
-        Dim brush As New System.Drawing.Drawing2D.LinearGradientBrush(pnlMenu.ClientRectangle, Color.White, Color.FromArgb(212, 212, 212), 90)
-        e.Graphics.FillRectangle(brush, pnlMenu.ClientRectangle)
+        Using brush As New System.Drawing.Drawing2D.LinearGradientBrush(pnlMenu.ClientRectangle, Color.White, Color.FromArgb(212, 212, 212), 90)
+            e.Graphics.FillRectangle(brush, pnlMenu.ClientRectangle)
+        End Using
     End Sub
 
     Private Sub spltBtnMenuPos_Click(sender As Object, e As EventArgs) Handles spltBtnMenuPos.Click

@@ -16,7 +16,7 @@ Public Class ProgressPanel
             While Me.ProgressBar1.Value < 100
 
                 Dim progressPercentage As Integer = Convert.ToInt32(Me.GuiController.GetProgressPercentage())
-                Me.ProgressBar1.Increment(progressPercentage)
+                Me.ProgressBar1.Value = progressPercentage
 
                 Dim ElapsedTime = DateTime.Now()
                 ' The loop ends after 30 seconds even if the bar has not reached 100.

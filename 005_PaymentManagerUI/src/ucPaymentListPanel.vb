@@ -32,6 +32,10 @@ Partial Public Class ucPaymentListPanel
 
     Public Overloads Sub Add(ByVal pos As ucPaymentEntry)
         SyncLock Me.Controls
+            ' The "No Results" label left by the last removal goes once an entry is added.
+            For Each emptyLabel As Label In Me.Controls.OfType(Of Label)().ToList()
+                Me.Controls.Remove(emptyLabel)
+            Next
             pos.Top = intNextControlHeight
             pos.Width = Me.Width - 2
             Me.Controls.Add(pos)
@@ -60,7 +64,7 @@ Partial Public Class ucPaymentListPanel
             End If
         Next
         Me.intNextControlHeight = i
-        ' The "No Results" label is not an entry, so restacking skips it, and only Clear removes
+        ' The "No Results" label is not an entry, so restacking skips it, and Add or Clear removes
         ' it.
         If Me.Controls.Count = 0 Then
             SetEmptyDisplay()

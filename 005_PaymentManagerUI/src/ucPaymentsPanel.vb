@@ -27,6 +27,10 @@ Public Class ucPaymentsPanel
     Private Sub ShowPaymentsPanel(ByVal sender As ucPaymentEntry)
         Dim adp As New ucPaymentDetails(sender.Payment, Me.mGuiController)
         AddHandler adp.Reload, AddressOf ReloadHandler
+        ' The details shown before are disposed, which also takes them off the panel.
+        For Each oldDetails As Control In Me.PaymentDetailsPanel.Controls.Cast(Of Control)().ToList()
+            oldDetails.Dispose()
+        Next
         Me.PaymentDetailsPanel.Controls.Clear()
         Me.PaymentDetailsPanel.Controls.Add(adp)
 
@@ -70,9 +74,13 @@ Public Class ucPaymentsPanel
         End If
     End Sub
 
+    Private Delegate Sub delClearDetails(ByVal paymentId As Decimal)
     Private Sub ClearDetails(ByVal paymentId As Decimal)
 
-        If PaymentDetailsPanel.Controls.Count > 0 Then
+        ' Like the removal, this runs on the UI thread when the notice arrives off it.
+        If Me.PaymentDetailsPanel.InvokeRequired Then
+            Me.PaymentDetailsPanel.Invoke(New delClearDetails(AddressOf ClearDetails), New Object() {paymentId})
+        ElseIf PaymentDetailsPanel.Controls.Count > 0 Then
             Dim selectedDr As ucPaymentEntry = Me.PaymentListPanel.SelectedItem
             If Not selectedDr Is Nothing AndAlso selectedDr.Payment.Id = paymentId Then
                 'Clear the controls

@@ -121,7 +121,7 @@ Public Class ucPosEntry
 
                 End If
 
-                Me.shapeStatus.FillColor = Color.Orange
+                Me.shapeStatus.FillColor = Color.Green
                 Me.Refresh()
             ElseIf Me.Status = POSStatus.DISCONNECTED Then
                 Me.shapeStatus.FillColor = Color.Orange

@@ -40,6 +40,10 @@ Public Class ucPosListPanel
     Public Shadows Sub Add(ByVal pos As ucPosEntry)
 
         SyncLock Me.Controls
+            ' The "No Results" label left by the last removal goes once an entry is added.
+            For Each emptyLabel As Label In Me.Controls.OfType(Of Label)().ToList()
+                Me.Controls.Remove(emptyLabel)
+            Next
             pos.Top = intNextControlHeight
             pos.Width = Me.Width - 2
 

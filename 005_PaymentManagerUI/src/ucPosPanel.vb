@@ -39,6 +39,10 @@ Public Class ucPosPanel
 
         Dim view As New ucPosDetails(sender.Pos, mGuiController)
         AddHandler view.Reload, AddressOf Me.ReloadHandler
+        ' The details shown before are disposed, which also takes them off the panel.
+        For Each oldView As Control In Me.PosDetailsPanel.Controls.Cast(Of Control)().ToList()
+            oldView.Dispose()
+        Next
         Me.PosDetailsPanel.Controls.Clear()
         Me.PosDetailsPanel.Controls.Add(view)
 

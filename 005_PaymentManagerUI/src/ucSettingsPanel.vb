@@ -100,12 +100,11 @@ Public Class ucSettingsPanel
         ' from painting it.
         Me.Refresh()
         Me.ProgressBar1.Value = 0
-        ' The loop runs on the UI thread, so the form handles no input until it ends. Each poll's
-        ' value is added to the bar rather than assigned, so returns of 30, 30 and 40 reach 100
-        ' after three polls; ProgressBar.Increment stops at Maximum, which is 100 here.
+        ' The loop runs on the UI thread, so the form handles no input until it ends. The service
+        ' reports how far the update has got, so each poll's value is shown as it is.
         While Me.ProgressBar1.Value < 100
             Dim token As Integer = Convert.ToInt32(Me.mGuiController.GetProgressPercentage())
-            Me.ProgressBar1.Increment(token)
+            Me.ProgressBar1.Value = token
 
             'Prevent from looping forever
             If DateTime.Now > startTime.AddSeconds(30) Then
@@ -134,7 +133,14 @@ Public Class ucSettingsPanel
         'check that new settings are ready
         If Not Me.mNewSettings Is Nothing Then
             settingsString = Utilities.XmlSerializeObject(Me.mNewSettings)
-            Me.mGuiController.UpdateSettings(settingsString)
+            Try
+                Me.mGuiController.UpdateSettings(settingsString)
+            Catch ex As Exception
+                ' This runs on a worker thread, where an exception would end the monitor.
+                MessageBox.Show("Settings could not be saved : " & ex.Message)
+                Me.mNewSettings = Nothing
+                Return
+            End Try
             ' The change flag is set only after UpdateSettings has been called, and it is set on
             ' the worker thread.
             My.Settings.Item("bolSettingsChanged") = True

@@ -34,7 +34,8 @@ Public Class ucTerminalPanel
     End Sub
 
     Public Sub ProcessLine(ByVal line As String)
-        If Not line Is Nothing AndAlso Not line Is String.Empty Then
+        ' A line without fields, blank ones included, is ignored.
+        If Not line Is Nothing AndAlso line.Contains(",") Then
 
             ' Field 1 is the command and field 2 the terminal address; C lines also carry waiter
             ' id, reference and a numeric operation in fields 3 to 5.

@@ -8,6 +8,7 @@ Public Class EncryptionTests
         Dim secret = encryption.EncryptString("PAYMENT LODGED")
         Assert.NotEqual("PAYMENT LODGED", secret)
         Assert.Equal("PAYMENT LODGED", encryption.DecryptString(secret))
+        Assert.Equal("CAFÉ £5", encryption.DecryptString(encryption.EncryptString("CAFÉ £5")))
     End Sub
 
 End Class

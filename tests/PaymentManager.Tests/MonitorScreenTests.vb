@@ -57,6 +57,22 @@ Public Class MonitorScreenTests
     End Sub
 
     <Fact>
+    Public Sub LiveLinesUpdateTheTerminalListAndTheTillsLight()
+        Using terminalsPanel As New PaymentManagerUI.ucTerminalPanel(New List(Of Terminal) From {New Terminal With {.IPAddress = "127.0.0.3"}}, Nothing),
+              tillsPanel As New PaymentManagerUI.ucPosPanel(New List(Of Pos) From {New SocketPOS With {.Id = 1, .Description = "TILL 1"}}, Nothing)
+            ' The last terminal leaves, then another comes: the list holds only the new entry.
+            terminalsPanel.ProcessLine("TERMINAL,D,127.0.0.3")
+            terminalsPanel.ProcessLine("TERMINAL,C,127.0.0.4,W1,TABLE 1,0")
+            Dim list = CType(Member(terminalsPanel, "TerminalListPanel"), Control)
+            Assert.Equal({"ucTerminalEntry"}, list.Controls.Cast(Of Control)().Select(Function(c) c.GetType().Name))
+            ' A connected till's light is green.
+            tillsPanel.UpdatePosStatus(1, PaymentManagerContracts.POSStatus.CONNECTED)
+            Dim entry = CType(Member(tillsPanel, "PosListPanel"), Control).Controls(0)
+            Assert.Equal(Drawing.Color.Green, CType(Member(entry, "shapeStatus"), Microsoft.VisualBasic.PowerPacks.OvalShape).FillColor)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SettingsPanelRefusesAnEmptyPathAndABadExtension()
         Dim settingsXml As String
         Using service As New ServiceDomain()

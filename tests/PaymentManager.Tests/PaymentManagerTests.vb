@@ -53,6 +53,12 @@ Public Class PaymentManagerTests
     End Sub
 
     <Fact>
+    Public Sub SettingsWithAValueLeftUnsetAreNotEqual()
+        Assert.False(New TextSettings With {.FilePath = "C:\Text\"}.Equals(New TextSettings()))
+        Assert.False(New Settings With {.LogPath = "C:\Logs\"}.Equals(New Settings()))
+    End Sub
+
+    <Fact>
     Public Sub GenerateBRecordLaysOutTheFields()
         Dim manager = NewManager()
         Dim payment = NewPayment(manager, "TABLE 3")

@@ -32,13 +32,19 @@ Public Class TillTests
             Assert.StartsWith("-80,", Device.Send(Till, PaymentManagerTests.BRecord("TABLE 9")))
             Assert.StartsWith("-2,", Device.Send(Till, PaymentManagerTests.BRecord("TABLE 8", transactionType:="09")))
             Assert.StartsWith("-30,", Device.Send(Till, PaymentManagerTests.BRecord(New String("X"c, 21))))
+            Assert.StartsWith("-12,", Device.Send(Till, "B,,01,0000,,,,,,,12.50,0"))
             Assert.Contains("UNKNOWN MESSAGE", Device.Send(Till, "NOSUCHTYPE,1"))
+            ' A bill without cash-back is lodged, and a one-byte message does not end the connection.
+            Assert.Contains("PAYMENT LODGED SUCCESSFULLY", Device.Send(Till, PaymentManagerTests.BRecord("TABLE 7").Replace(",12.50,0,", ",12.50,,")))
+            Assert.StartsWith("BILLINFO,", Device.Converse(Till, 3000, "X", "BILLINFO,TABLE 7")(1))
         End Using
     End Sub
 
     <Fact>
     Public Sub BillInfoAndCancelFollowThePaymentsLock()
-        Using service As New ServiceDomain()
+        ' An unreadable save file is skipped, and cancelled payments are still removed.
+        File.WriteAllText(ServiceDomain.TempFile, "NOT A DATE" & vbLf)
+        Using service As New ServiceDomain(keepPayments:=True)
             Device.Send(Till, PaymentManagerTests.BRecord("TABLE 3"))
             Assert.StartsWith("BILLINFO,1,WAITING,", Device.Send(Till, "BILLINFO,TABLE 3"))
             Assert.StartsWith("-77,", Device.Send(Till, "BILLINFO,NO SUCH TABLE"))
@@ -73,6 +79,7 @@ Public Class TillTests
             Dim reply = Device.Send(Till, "REQINFO,1", 70000)
             Assert.StartsWith("-77,1,", reply)
             Assert.Contains("REQINFO UNSUCCESSFUL", reply)
+            Assert.Contains("LOGON UNSUCCESSFUL", Device.Send(Till, "O,1", 70000))
             Using pedDevice As New Device(Ped)
                 pedDevice.Reply = "0,1,,,,,,,,,,,,,,,REQINFO OK,,,"
                 Assert.Equal(pedDevice.Reply, Device.Send(Till, "REQINFO,1"))
