@@ -131,8 +131,8 @@ Public MustInherit Class SocketClient
     ''' <summary>
     ''' Reuses a connected socket unless forceNewSocket is set. A socket is created when none
     ''' exists, when the old one is no longer connected, or when one is forced. The connection goes
-    ''' to DefaultPortNumber, not IncomingPortNumber. Any failure, including an unparsable IPAddress, returns False instead of
-    ''' throwing.
+    ''' to DefaultPortNumber, not IncomingPortNumber. Any failure, including an unparsable
+    ''' IPAddress, returns False instead of throwing.
     ''' </summary>
     Protected Function Connect(Optional ByVal forceNewSocket As Boolean = False) As Boolean
         Try
