@@ -2,13 +2,13 @@ Public Interface ITerminalSocketClient
     Inherits ISocketClient
 
     ''' <summary>
-    ''' These overload the three-argument ISocketClient.Send, which stays callable through this interface.
-    ''' </summary>
-    ''' <summary>
     ''' The address of the till that this terminal's requests are answered for.
     ''' </summary>
     Property [DefaultPosIPAddress]() As String
 
+    ''' <summary>
+    ''' These overload the three-argument ISocketClient.Send, which stays callable through this interface.
+    ''' </summary>
     Overloads Function Send(ByVal message As String,
                ByVal messageType As String,
                ByVal size As Integer,
