@@ -23,8 +23,7 @@ Public Class LogManager
 #Region "Publics"
     Public ReadOnly Property LogWriterList As Collection(Of ILogWriter)
         Get
-            Dim tempCollection As New Collection(Of ILogWriter)(_mLogWriterList)
-            Return tempCollection
+            Return New Collection(Of ILogWriter)(_mLogWriterList)
         End Get
     End Property
 
@@ -57,32 +56,32 @@ Public Class LogManager
         If logEntry Is Nothing Then
             Exit Sub
         End If
-        Dim mLogEntry As LogEntry
-        mLogEntry = TryCast(logEntry, LogEntry)
-        If mLogEntry Is Nothing Then
+        Dim entry As LogEntry
+        entry = TryCast(logEntry, LogEntry)
+        If entry Is Nothing Then
             Exit Sub
         End If
 
         Try
             'filtered for every writer
-            If mLogEntry.LogLevel >= Me.LogLevel Then
-                With mLogEntry
+            If entry.LogLevel >= Me.LogLevel Then
+                With entry
                     .SourceVersion = _mSourceVersion
                     .MachineName = _mMachineName
                     .SourceName = _mSourceName   
                     .Domain = _mDomainName
                 End With
-                Dim e As New LogEventArgs With {.LogEntry = mLogEntry}
+                Dim e As New LogEventArgs With {.LogEntry = entry}
                 RaiseEvent Log(Me, e)
             ElseIf logEntry.LogText IsNot Nothing AndAlso IsInRegExList(logEntry.LogText) Then
                 'filtered for every writer
-                With mLogEntry
+                With entry
                     .SourceVersion = _mSourceVersion
                     .MachineName = _mMachineName
                     .SourceName = _mSourceName
                     .Domain = _mDomainName
                 End With
-                Dim e As New LogEventArgs With {.LogEntry = mLogEntry}
+                Dim e As New LogEventArgs With {.LogEntry = entry}
                 RaiseEvent Log(Me, e)
             End If
         Catch ex As Exception

@@ -65,8 +65,8 @@ Public Class FileWriter
                 SyncLock Me
                     ' The stamp changes on the hour. An entry at 14:59 gives a stamp ending in
                     ' "-14", and the first entry at 15:00 gives "-15", which reopens the file.
-                    Dim mCurrentDate As String = Format(DateTime.Now, "ddMMyy-HH")
-                    If mCurrentDate <> _mCurrentDate Then
+                    Dim currentDate As String = Format(DateTime.Now, "ddMMyy-HH")
+                    If currentDate <> _mCurrentDate Then
                         OpenFile(_mSettings.FilePath, _mSettings.FileName)
                     End If
                     ' Entries of any other type are skipped without error.

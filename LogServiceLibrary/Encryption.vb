@@ -140,7 +140,7 @@ Public Class Encryption
 
         Try
             Dim cryptoTransform As ICryptoTransform = _mSymmetricAlgorithm.CreateDecryptor()
-            Dim buffer As Byte() = New Byte((2048)) {}
+            Dim buffer As Byte() = New Byte(2048) {}
             Using cryptoStream As New CryptoStream(inStream, cryptoTransform, CryptoStreamMode.Read)
                 inStream.Position = 0
                 bytesRead = cryptoStream.Read(buffer, 0, buffer.Length)
