@@ -29,7 +29,6 @@ Public Class PosSocketClient
     Protected Overrides Sub StartReceive(ByVal ar As System.IAsyncResult)
         Dim message As String = String.Empty
         Me.LastReceived = String.Empty
-        Dim Buffer1 As Byte()
         Try
             Dim DataRead As Integer
             ' With no socket it exits without a disconnect event and without re-arming, so
@@ -48,12 +47,8 @@ Public Class PosSocketClient
             End SyncLock
             ' A read of 0 bytes takes the disconnect branch.
             If DataRead > 0 Then
-                ReDim Buffer1(DataRead)
-                ' Buffer1 now refers to the shared receive buffer. Only the first DataRead bytes
-                ' are decoded.
-                Buffer1 = Me.Buffer
                 ' Decodes with the system ANSI code page, while GUIClient sends UTF-8.
-                message &= System.Text.Encoding.Default.GetString(Buffer1, 0, DataRead)
+                message &= System.Text.Encoding.Default.GetString(Me.Buffer, 0, DataRead)
                 Me.LastReceived = message
                 Me.Logger.WriteLog("RX : " & Socket.RemoteEndPoint.ToString & " - " & message, LogType.Normal, LogLevelType.All)
                 ' Do not send messages with header WAITER over payment manager channel.
@@ -63,8 +58,6 @@ Public Class PosSocketClient
                     args.Message = message
                     OnMessageReceived(args)
                 End If
-
-                Buffer1 = Nothing
             Else
                 Dim e As New PaymentManagerContracts.ClientDisconnectedEventArgs
                 e.Client = Me

@@ -60,7 +60,7 @@ Public Class P_MessageProcessor
         'Message Format
         '<Message.MessageType>,<TerminalIPAddress>,<MessageToSend (delimited by , if multi fields)>
 
-        Dim mLoops As Integer
+        Dim loops As Integer
 
         mRecordType = mMessage.RequestContents(0)
         mTerminalIPAddress = mMessage.RequestContents(1)
@@ -72,8 +72,8 @@ Public Class P_MessageProcessor
         mMessageToSend = String.Empty
         ' Fields from index 2 onwards are rejoined with commas. For example, "UPDAPP,<ip>,A,B"
         ' gives "A,B" followed by CRLF.
-        For mLoops = 2 To mMessage.RequestContents.GetUpperBound(0)
-            mMessageToSend = mMessageToSend & mMessage.RequestContents(mLoops) & ","
+        For loops = 2 To mMessage.RequestContents.GetUpperBound(0)
+            mMessageToSend = mMessageToSend & mMessage.RequestContents(loops) & ","
         Next
 
         mMessageToSend = mMessageToSend.Remove(mMessageToSend.Length - 1, 1) & vbCrLf

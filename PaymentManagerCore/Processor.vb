@@ -145,8 +145,7 @@ Public Class Processor
         Try
             mLogger = Nothing
 
-            Dim lManager As New LogManager()
-            mLogger = New Logger(lManager, "Dev")
+            mLogger = New Logger(New LogManager(), "Dev")
 
             If mLogger Is Nothing Then
                 Throw New ArgumentException("Error in creating Logger")
@@ -165,20 +164,20 @@ Public Class Processor
     Private Sub ClientConnectedHandler(sender As Object, e As ClientConnectedEventArgs)
         Dim endpoint = DirectCast(e.Socket.RemoteEndPoint, System.Net.IPEndPoint)
 
-        Dim mNewClient As ISocketClient = Nothing
+        Dim newClient As ISocketClient = Nothing
 
         Try
-            Dim mSocketPOS As ISocketPOS = mPosManager.GetPOS(endpoint.Address.ToString())
+            Dim socketPOS As ISocketPOS = mPosManager.GetPOS(endpoint.Address.ToString())
 
-            If Not mSocketPOS Is Nothing Then
+            If Not socketPOS Is Nothing Then
                 ' Uses the port configured for that till, not the remote port.
-                mNewClient = New PosSocketClient(e.Socket, mSocketPOS.PortNumber, mLogger)
-                mPosManager.ConnectToPos(endpoint.Address.ToString(), mNewClient)
+                newClient = New PosSocketClient(e.Socket, socketPOS.PortNumber, mLogger)
+                mPosManager.ConnectToPos(endpoint.Address.ToString(), newClient)
             Else
-                mNewClient = New TerminalSocketClient(e.Socket, mLogger)
-                mTerminalManager.StartTerminalCommunication(DirectCast(mNewClient, ITerminalSocketClient))
+                newClient = New TerminalSocketClient(e.Socket, mLogger)
+                mTerminalManager.StartTerminalCommunication(DirectCast(newClient, ITerminalSocketClient))
             End If
-            DirectCast(mNewClient, SocketClient).StartReceiving()
+            DirectCast(newClient, SocketClient).StartReceiving()
         Catch ex As Exception
             Throw
         End Try

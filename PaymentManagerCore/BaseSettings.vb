@@ -15,14 +15,14 @@ Public Class BaseSettings
         ' one side are ignored, so objects of different types can be equal.
         For i As Integer = 0 To otherProperties.Length - 1
             For j As Integer = 0 To properties.Length - 1
-                If [otherProperties](i).Name = properties(j).Name Then
+                If otherProperties(i).Name = properties(j).Name Then
                     ' Strings compare without regard to case. Other values use the late-bound =
                     ' operator.
-                    If TypeOf [otherProperties](i).GetValue(obj, Nothing) Is String Then
-                        If Not [otherProperties](i).GetValue(obj, Nothing).ToString().ToLowerInvariant() = CStr(properties(j).GetValue(Me, Nothing))?.ToLowerInvariant() Then
+                    If TypeOf otherProperties(i).GetValue(obj, Nothing) Is String Then
+                        If Not otherProperties(i).GetValue(obj, Nothing).ToString().ToLowerInvariant() = CStr(properties(j).GetValue(Me, Nothing))?.ToLowerInvariant() Then
                             Return False
                         End If
-                    ElseIf Not [otherProperties](i).GetValue(obj, Nothing) = properties(j).GetValue(Me, Nothing) Then
+                    ElseIf Not otherProperties(i).GetValue(obj, Nothing) = properties(j).GetValue(Me, Nothing) Then
                         Return False
                     End If
                 End If

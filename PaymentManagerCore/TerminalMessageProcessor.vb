@@ -47,7 +47,7 @@ Public Class TerminalMessageProcessor
                 Case MessageType.GetPrintBill
                     message.MessageProcessor = New GetPrintBill_MessageProcessor(message, mLogger, mPaymentManager, mTerminal)
                 Case MessageType.GetVAT
-                    message.MessageProcessor = New GetVat_MessageProcessor(mLogger, message, mTerminal, mPaymentManager, mSettings)
+                    message.MessageProcessor = New GetVAT_MessageProcessor(mLogger, message, mTerminal, mPaymentManager, mSettings)
                     ' FIXED: Temporary Fix - Close Bill message does not seem to receive final response.
                     mTerminal.Status = TerminalStatus.CONNECTED
                 Case MessageType.Result

@@ -4,7 +4,7 @@ Imports PaymentManagerContracts
 ''' Handles GETVAT: finds the payment by bill ID, forwards a VAT request to the POS and always
 ''' answers the terminal with DONE.
 ''' </summary>
-Public Class GetVat_MessageProcessor
+Public Class GetVAT_MessageProcessor
     Implements IMessageProcessor
 
     ' GETVAT,101,21,172.21.148.115,3721

@@ -124,7 +124,7 @@ Public MustInherit Class Pos
         If message.Sender.ClientType = ClientType.Socket Then
             RemoveSocketPOSMessage(message.Sender)
         ElseIf message.Sender.ClientType = ClientType.Text Then
-            RemoveTextPOMessageS(message.Sender)
+            RemoveTextPOSMessage(message.Sender)
         End If
     End Sub
 
@@ -132,7 +132,7 @@ Public MustInherit Class Pos
     '''  Private method for removing finsihed text message. 
     ''' </summary>
     ''' <remarks></remarks>
-    Private Sub RemoveTextPOMessageS(ByVal client As ITextClient)
+    Private Sub RemoveTextPOSMessage(ByVal client As ITextClient)
         For Each message In mMessages
             If message.Sender.ClientType = ClientType.Text Then
                 Dim msgClient As ITextClient = TryCast(message.Sender, ITextClient)

@@ -15,11 +15,11 @@ Public Class PaymentMessage
     Public Property AuthorizationSource As String Implements IPaymentMessage.AuthorizationSource
     Public Property BankAccountNumber As String Implements IPaymentMessage.BankAccountNumber
     Public Property BankSortCode As String Implements IPaymentMessage.BankSortCode
-    Public Property CardholderAddress As String Implements IPaymentMessage.CardHolderAddress
-    Public Property CardholderName As String Implements IPaymentMessage.CardHolderName
+    Public Property CardholderAddress As String Implements IPaymentMessage.CardholderAddress
+    Public Property CardholderName As String Implements IPaymentMessage.CardholderName
     Public Property ChequeNumber As String Implements IPaymentMessage.ChequeNumber
     Public Property ChequeType As String Implements IPaymentMessage.ChequeType
-    Public Property Cvv As String Implements IPaymentMessage.CVV
+    Public Property Cvv As String Implements IPaymentMessage.Cvv
     Public Property EftSequenceNumber As String Implements IPaymentMessage.EFTSequenceNumber
     Public Property ExpiryDate As String Implements IPaymentMessage.ExpiryDate
     Public Property IssueNumber As String Implements IPaymentMessage.IssueNumber
@@ -58,15 +58,15 @@ Public Class PaymentMessage
     End Sub
 
     Private Sub ValidateTransactionValue()
-        Dim mboself As Modifier
-        If Not SharedValidators.validatedecimal(TransactionValue) Then
+        Dim modifierFlags As Modifier
+        If Not SharedValidators.ValidateDecimal(TransactionValue) Then
             Throw New ValidationException("-40,1," & TransactionValue & "," & CashBack & ",,,,,,,,,,,,,,Purchase/refund value bad or missing,,,")
         End If
         If TransactionValue < 0 Or TransactionValue > 999999 Then
             Throw New ValidationException("-40,1," & TransactionValue & "," & CashBack & ",,,,,,,,,,,,,,Purchase/refund value bad or missing,,,")
         End If
-        mboself = New Modifier(Modifier)
-        If TransactionValue = 0 And Not mboself.allowzerovalue And RequestToken <> "3" Then
+        modifierFlags = New Modifier(Modifier)
+        If TransactionValue = 0 And Not modifierFlags.AllowZeroValue And RequestToken <> "3" Then
             Throw New ValidationException("-40,1," & TransactionValue & "," & CashBack & ",,,,,,,,,,,,,,Purchase/refund value bad or missing,,,")
         End If
         If MessageType = MessageType.B And RequestToken <> "3" Then
@@ -82,7 +82,7 @@ Public Class PaymentMessage
     Private Sub ValidateCashbackValue()
 
         If Not CashBack.Trim = "" Then
-            If Not SharedValidators.validatedecimal(CashBack.Trim) Then
+            If Not SharedValidators.ValidateDecimal(CashBack.Trim) Then
                 Throw New ValidationException("-41,1," & TransactionValue & "," & CashBack & ",,,,,,,,,,,,,,Cash-back value bad or missing,,,")
             End If
         End If
@@ -99,7 +99,7 @@ Public Class PaymentMessage
     End Sub
 
     Private Sub ValidateTransactionType()
-        If Not SharedValidators.validatestringlength(TransactionType, 2) Then
+        If Not SharedValidators.ValidateStringLength(TransactionType, 2) Then
             Throw New ValidationException("-2,1," & TransactionValue & "," & CashBack & ",,,,,,,,,,,,,,Invalid transaction type,,,")
         End If
 
@@ -117,7 +117,7 @@ Public Class PaymentMessage
     End Sub
 
     Private Sub ValidateModifier()
-        If Not SharedValidators.validatestringlength(Modifier, 4) Then
+        If Not SharedValidators.ValidateStringLength(Modifier, 4) Then
             Throw New ValidationException("-34,1," & TransactionValue & "," & CashBack & ",,,,,,,,,,,,,,Modifier field invalid/missing,,,")
         End If
     End Sub

@@ -76,14 +76,14 @@ Public Class CancelBill_MessageProcessor
         'CancelBill Message Format
         'CANCELBILL,PaymentReference
 
-        Dim mMessageContents() As String
+        Dim messageContents() As String
 
-        mMessageContents = mMessage.RequestContents
+        messageContents = mMessage.RequestContents
 
-        mRequestType = mMessageContents(0)
+        mRequestType = messageContents(0)
 
-        If mMessageContents.Length > 1 Then
-            mReference = mMessageContents(1)
+        If messageContents.Length > 1 Then
+            mReference = messageContents(1)
             ' The reference is used as sent, without trimming.
             If mReference Is Nothing Or mReference = String.Empty Then
                 BuildException(-77, "Invalid payment reference in CANCELBILL")

@@ -73,16 +73,16 @@ Public Class BillInfo_MessageProcessor
         'BillInfo Message Format
         'BILLINFO,PaymentReference
 
-        Dim mMessageContents() As String
+        Dim messageContents() As String
 
-        mMessageContents = mMessage.RequestContents
+        messageContents = mMessage.RequestContents
 
-        mRequestType = mMessageContents(0).Trim
+        mRequestType = messageContents(0).Trim
 
         ' The reference field is optional. A present reference is trimmed, and one the validator
         ' rejects throws.
-        If mMessageContents.Length > 1 Then
-            mReference = mMessageContents(1).Trim
+        If messageContents.Length > 1 Then
+            mReference = messageContents(1).Trim
             If Not SharedValidators.ValidateNullOrEmptyString(mReference) Then
                 BuildException(-77, "BillInfo Failed - INVALID REFERENCE")
             End If

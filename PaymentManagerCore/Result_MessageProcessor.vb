@@ -129,11 +129,10 @@ Public Class Result_MessageProcessor
         ' The command is "0" only when field 3 is exactly "0" after trimming. Any other value,
         ' such as "00", gives "7".
         Dim builder As New System.Text.StringBuilder()
-        Dim returnMessage As String
 
         ' Command
         ' our Pos will always return 00. Another pos could return 20,40,60 or 80 in addition to the 00 from the Pos
-        If (data(3).Trim().ToString() = "0") Then
+        If (data(3).Trim() = "0") Then
             builder.Append("0") ' 0 = Command
         Else
             builder.Append("7") ' 0 = Command
@@ -210,8 +209,7 @@ Public Class Result_MessageProcessor
             builder.Append(reference.Trim())
         End If
 
-        returnMessage = builder.ToString()
-        Return returnMessage
+        Return builder.ToString()
     End Function
 
     ''' <summary>
