@@ -65,7 +65,7 @@ Public Class GetPrintBill_MessageProcessor
             Dim payment As IPayment = mPaymentManager.GetPaymentById(CDec(mBillID.Trim()))
 
             '---first print the bill
-            SetTerminalUIProperties(TerminalOperation.PrintBill, payment.Reference)
+            SetTerminalUIProperties(TerminalOperation.PRINTBILL, payment.Reference)
             PrintBill(bRecord)
 
             ' Land back to GETBILL message processing cycle

@@ -77,7 +77,7 @@ Public Class Message
         End Get
         Set(value As MessageStatus)
             mStatus = value
-            If value = MessageStatus.Completed Or value = MessageStatus.CANCELLED Then
+            If value = MessageStatus.COMPLETED Or value = MessageStatus.CANCELLED Then
                 RaiseEvent MessageCompleted(Me, Nothing)
             End If
         End Set

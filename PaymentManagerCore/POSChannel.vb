@@ -94,10 +94,10 @@ Public MustInherit Class POSChannel
                     End If
                     RaiseEvent Shutdown(Me, New ShutdownEventArgs)
 
-                Case MessageType.BillInfo
+                Case MessageType.BILLINFO
                     mMessage.MessageProcessor = New BillInfo_MessageProcessor(mMessage, mPaymentManager)
 
-                Case MessageType.CancelBill
+                Case MessageType.CANCELBILL
                     mMessage.MessageProcessor = New CancelBill_MessageProcessor(mMessage, mPaymentManager)
 
                 ' only applicable to socket pos

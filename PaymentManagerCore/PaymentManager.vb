@@ -84,7 +84,7 @@ Public Class PaymentManager
             removalThread.IsBackground = True
             removalThread.Priority = ThreadPriority.Lowest
             removalThread.Start()
-            Me.mStatus = Status.STARTED
+            Me.mStatus = Status.Started
         Catch ex As Exception
             If Me.mPayments Is Nothing Then Me.mPayments = New List(Of Payment)
             If Me.mPaymentRemovalQueue Is Nothing Then Me.mPaymentRemovalQueue = New List(Of IPayment)
@@ -96,7 +96,7 @@ Public Class PaymentManager
     ''' <remarks></remarks>
     Public Sub [Stop]() Implements IPaymentManager.Stop
         'terminate worker thread
-        Me.mStatus = Status.STOPPED
+        Me.mStatus = Status.Stopped
         'write payments to file
         Try
             ' The file is overwritten on every stop. When nothing is unpaid it holds only the date
@@ -157,7 +157,7 @@ Public Class PaymentManager
                     .Message = message
                     ' LodgedBy holds the IP address for socket senders and the input file name for
                     ' every other sender type.
-                    If sender.ClientType = ClientType.SOCKET Then
+                    If sender.ClientType = ClientType.Socket Then
                         Dim socket As ISocketClient = TryCast(sender, ISocketClient)
                         .LodgedBy = socket.IPAddress
                     Else
@@ -267,7 +267,7 @@ Public Class PaymentManager
         ' The return value is an empty string when the payment was cancelled. It is the LockedBy
         ' value when the payment is LOCKED or PROCESSED, and "NOT FOUND" when the sender has no
         ' payment.
-        If sender.ClientType = ClientType.SOCKET Then
+        If sender.ClientType = ClientType.Socket Then
             Return CancelPaymentFromSocketClient(sender)
         Else
             Return CancelPaymentFromTextClient(sender)
@@ -278,7 +278,7 @@ Public Class PaymentManager
             For Each payment As IPayment In mPayments
                 ' The first payment in list order from the same IP and incoming port is acted on,
                 ' whatever its status.
-                If payment.Message.Sender.ClientType = ClientType.SOCKET Then
+                If payment.Message.Sender.ClientType = ClientType.Socket Then
                     Dim client As ISocketClient = TryCast(payment.Message.Sender, ISocketClient)
                     If client.IPAddress = sender.IPAddress AndAlso client.IncomingPortNumber = sender.IncomingPortNumber Then
                         'check if we can cancel the payment as it is in progress
@@ -300,7 +300,7 @@ Public Class PaymentManager
             For Each payment As IPayment In mPayments
                 ' The first payment in list order with the same input file name is acted on,
                 ' whatever its status.
-                If payment.Message.Sender.ClientType = ClientType.TEXT Then
+                If payment.Message.Sender.ClientType = ClientType.Text Then
                     Dim client As ITextClient = TryCast(payment.Message.Sender, ITextClient)
                     If client.InputFileName = sender.InputFileName Then
                         'check if we can cancel the payment as it is in progress
@@ -343,7 +343,7 @@ Public Class PaymentManager
                         ' cancelled.
                         mPayments.Remove(payment)
                         If payment.Message IsNot Nothing Then
-                            If payment.Message.Sender.ClientType = ClientType.SOCKET Then
+                            If payment.Message.Sender.ClientType = ClientType.Socket Then
                                 Me.SendCancelNotification(payment.Message.SocketClient)
                             Else
                                 Me.SendCancelNotification(payment.Message.TextClient)
@@ -644,7 +644,7 @@ Public Class PaymentManager
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub ProcessRemovalQueue()
-        While Me.mStatus = Status.STARTED
+        While Me.mStatus = Status.Started
             If mPaymentRemovalQueue.Count > 0 Then
                 ' Only the head of the queue is handled on each pass. A completed payment at the
                 ' head delays every entry behind it by a minute.
@@ -704,7 +704,7 @@ Public Class PaymentManager
     ''' <returns>The payment</returns>
     ''' <remarks></remarks>
     Public Function GetPaymentBySender(ByVal sender As IClient) As IPayment Implements IPaymentManager.GetPaymentBySender
-        If sender.ClientType = ClientType.SOCKET Then
+        If sender.ClientType = ClientType.Socket Then
             Return Me.GetPaymentForSocketClient(sender)
         Else
             Return Me.GetPaymentForTextClient(sender)
@@ -713,7 +713,7 @@ Public Class PaymentManager
     Private Function GetPaymentForSocketClient(ByVal sender As ISocketClient) As IPayment
         SyncLock mPayments
             For Each payment As IPayment In mPayments
-                If payment.Message.Sender.ClientType = ClientType.SOCKET Then
+                If payment.Message.Sender.ClientType = ClientType.Socket Then
                     Dim client As ISocketClient = TryCast(payment.Message.Sender, ISocketClient)
                     If client.IPAddress = sender.IPAddress AndAlso client.IncomingPortNumber = sender.IncomingPortNumber Then
                         Return payment
@@ -726,7 +726,7 @@ Public Class PaymentManager
     Private Function GetPaymentForTextClient(ByVal sender As ITextClient) As IPayment
         SyncLock mPayments
             For Each payment As IPayment In mPayments
-                If payment.Message.Sender.ClientType = ClientType.TEXT Then
+                If payment.Message.Sender.ClientType = ClientType.Text Then
                     Dim client As ITextClient = TryCast(payment.Message.Sender, ITextClient)
                     If client.InputFileName = sender.InputFileName Then
                         Return payment

@@ -67,7 +67,7 @@ Public Class PosManager : Implements IPOSManager
             ' Only socket terminals hold a connection to drop. A failure on one terminal ends the
             ' loop, and the status is still set to Stopped.
             For Each posItem As IPOS In mListOfPos
-                If posItem.POSType = POSRouteType.Socket Then
+                If posItem.POSType = POSRouteType.SOCKET Then
                     Dim socketDevice As ISocketPOS = TryCast(posItem, ISocketPOS)
                     socketDevice.DisconnectPos()
                 End If
@@ -106,7 +106,7 @@ Public Class PosManager : Implements IPOSManager
         ' nothing, as it does for an unknown address.
         _pos = TryCast(GetPosByIdentifier(ipAddress), ISocketPOS)
         If _pos IsNot Nothing Then
-            If _pos.POSType = POSRouteType.Socket Then
+            If _pos.POSType = POSRouteType.SOCKET Then
                 ' Exact type match: a subclass of PosSocketClient is rejected.
                 If client.GetType() = GetType(PosSocketClient) Then
                     _pos.ConnectSocketPos(client)
@@ -114,7 +114,7 @@ Public Class PosManager : Implements IPOSManager
                     mLogger.WriteLog("Socket pos : " + _pos.Identifier + " tried a text communication. Text request discarded", 0, LogLevelType.Debug)
                     Return
                 End If
-            ElseIf _pos.POSType = POSRouteType.Text Then
+            ElseIf _pos.POSType = POSRouteType.TEXT Then
                 ' A matching text client is accepted without further action here.
                 If Not client.GetType() = GetType(TextClient) Then
                     mLogger.WriteLog("Text pos : " + _pos.Identifier + " tried a socket communication. Request discarded", 0, LogLevelType.Debug)
@@ -133,9 +133,9 @@ Public Class PosManager : Implements IPOSManager
             For Each _posRoute As POSRoute In listOfPosRoutes
                 _pos = Nothing
                 Select Case _posRoute.Method
-                    Case POSRouteType.Socket
+                    Case POSRouteType.SOCKET
                         _pos = New SocketPOS(CType(_posRoute, ISocketPOSRoute), mLogger, mPaymentManager, mTerminalManager, mSettings)
-                    Case POSRouteType.Text
+                    Case POSRouteType.TEXT
                         _pos = New TextPOS(CType(_posRoute, ITextPOSRoute), mLogger, mPaymentManager, mTerminalManager, mSettings)
                 End Select
                 If _pos IsNot Nothing Then
@@ -164,7 +164,7 @@ Public Class PosManager : Implements IPOSManager
         ' mListOfPos.
         mPaymentManager.WAITER_VALIDATION_POS = GetPosByIdentifier(mSettings.WaiterValidationSettings.IPAddress)
         Select Case mSettings.WaiterValidationSettings.Method
-            Case POSRouteType.Socket
+            Case POSRouteType.SOCKET
                 Dim socketRoute As SocketPOSRoute
                 socketRoute = New SocketPOSRoute With {
                     .Method = CType([Enum].Parse(GetType(POSRouteType), CInt(mSettings.WaiterValidationSettings.Method)), POSRouteType),
@@ -173,7 +173,7 @@ Public Class PosManager : Implements IPOSManager
                     .PortNumber = mSettings.WaiterValidationSettings.PortNumber,
                     .PEDIPAddress = "0.0.0.0"}
                 mPaymentManager.WAITER_VALIDATION_POS = New SocketPOS(socketRoute, mLogger, mPaymentManager, mTerminalManager, mSettings)
-            Case POSRouteType.Text
+            Case POSRouteType.TEXT
                 Dim textRoute As TextPOSRoute
                 textRoute = New TextPOSRoute With {
                     .Method = CType([Enum].Parse(GetType(POSRouteType), CInt(mSettings.WaiterValidationSettings.Method)), POSRouteType),
@@ -197,7 +197,7 @@ Public Class PosManager : Implements IPOSManager
         ' receives the lower Id.
         mPaymentManager.CLOSE_BILL_POS = GetPosByIdentifier(mSettings.CloseBillSettings.IPAddress)
         Select Case mSettings.CloseBillSettings.Method
-            Case POSRouteType.Socket
+            Case POSRouteType.SOCKET
                 Dim socketRoute As SocketPOSRoute
                 socketRoute = New SocketPOSRoute With {
                     .Method = mSettings.CloseBillSettings.Method,
@@ -206,7 +206,7 @@ Public Class PosManager : Implements IPOSManager
                     .PortNumber = mSettings.CloseBillSettings.PortNumber,
                     .PEDIPAddress = "0.0.0.0"}
                 mPaymentManager.CLOSE_BILL_POS = New SocketPOS(socketRoute, mLogger, mPaymentManager, mTerminalManager, mSettings)
-            Case POSRouteType.Text
+            Case POSRouteType.TEXT
                 Dim textRoute As TextPOSRoute
                 textRoute = New TextPOSRoute With {
                     .Method = mSettings.CloseBillSettings.Method,

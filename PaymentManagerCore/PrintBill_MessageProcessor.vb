@@ -116,7 +116,7 @@ Public Class PrintBill_MessageProcessor
     End Sub
 
     Private Sub SetTerminalUIProperties(ByVal reference As String)
-        mTerminal.Operation = TerminalOperation.PrintBill
+        mTerminal.Operation = TerminalOperation.PRINTBILL
         mTerminal.PaymentReference = reference
         mTerminal.EmployeeId = mWaiterID
         mTerminal.Status = TerminalStatus.PROCESSING

@@ -253,7 +253,7 @@ Public Class Result_MessageProcessor
     End Function
 
     Private Sub SetTerminalUIProperties(ByVal reference As String, ByVal employeeid As String)
-        mTerminal.Operation = TerminalOperation.Result
+        mTerminal.Operation = TerminalOperation.RESULT
         mTerminal.PaymentReference = reference
         mTerminal.EmployeeId = employeeid
         mTerminal.Status = TerminalStatus.PROCESSING

@@ -43,7 +43,7 @@ Public Class SocketPOS
         While Status = POSStatus.ConnectingManager And Date.Now < timer
             System.Threading.Thread.Sleep(1000)
         End While
-        Status = POSStatus.Disconnected
+        Status = POSStatus.DISCONNECTED
     End Sub
 
     ''' <summary>
@@ -53,7 +53,7 @@ Public Class SocketPOS
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Private Sub ClientDisconnectedEventHandler(ByVal sender As Object, ByVal e As PaymentManagerContracts.ClientDisconnectedEventArgs)
-        Status = POSStatus.Disconnected
+        Status = POSStatus.DISCONNECTED
         ' Unsubscribing both handlers stops the dropped client from reaching this POS. The sender
         ' is assumed to be an ISocketClient.
         RemoveHandler e.Client.MessageReceived, AddressOf MessageReceivedEventHandler

@@ -8,7 +8,7 @@ Public Class SocketSenderValidator
     Public Shared Sub ValidateSender(ByVal sender As ISocketClient, ByVal messageSender As ISocketClient, ByVal messages As List(Of IMessage))
 
         For Each message As IMessage In messages
-            If message.Sender.ClientType = ClientType.TERMINAL AndAlso _
+            If message.Sender.ClientType = ClientType.Terminal AndAlso _
                 message.Status <> MessageStatus.CANCELLED AndAlso _
                     sender.IPAddress = messageSender.IPAddress AndAlso _
                         sender.IncomingPortNumber = messageSender.IncomingPortNumber Then

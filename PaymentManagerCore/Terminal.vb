@@ -31,7 +31,7 @@ Public Class Terminal
             ' Disconnected raises TerminalDisconnected instead of StatusUpdated. Every other value
             ' raises StatusUpdated.
             mStatus = value
-            If mStatus = TerminalStatus.Disconnected Then
+            If mStatus = TerminalStatus.DISCONNECTED Then
                 RaiseEvent TerminalDisconnected(Me, New TerminalDisconnectedEventArgs With {.IPAddress = Me.IPAddress})
             Else
                 RaiseEvent StatusUpdated(Me, New TerminalStatusUpdatedEventArgs With {.Status = mStatus})
@@ -132,13 +132,13 @@ Public Class Terminal
     Private Sub ClientDisconnectedEventHandler(ByVal sender As Object, ByVal e As PaymentManagerContracts.ClientDisconnectedEventArgs)
         ' The setter already raises TerminalDisconnected. StatusUpdated below reports Disconnected
         ' as a separate event.
-        Me.Status = TerminalStatus.Disconnected
+        Me.Status = TerminalStatus.DISCONNECTED
         ' The handlers are on the client that raised this, which a message may have replaced.
         RemoveHandler CType(sender, ITerminalSocketClient).MessageReceived, AddressOf MessageReceivedEventHandler
         RemoveHandler CType(sender, ITerminalSocketClient).ClientDisconnected, AddressOf ClientDisconnectedEventHandler
         ' Cleared only after both handlers are removed from the old client.
         Client = Nothing
-        RaiseEvent StatusUpdated(Me, New TerminalStatusUpdatedEventArgs With {.Status = TerminalStatus.Disconnected})
+        RaiseEvent StatusUpdated(Me, New TerminalStatusUpdatedEventArgs With {.Status = TerminalStatus.DISCONNECTED})
     End Sub
 
     Private Sub MessageReceivedEventHandler(ByVal sender As Object, ByVal e As MessageReceivedEventArgs)

@@ -562,7 +562,7 @@ Public Class TerminalManager
             If terminal.IPAddress = t.IPAddress Then
 
                 ' Make sure we are still connected to terminal
-                If t.Status = TerminalStatus.Disconnected Or t.Status = TerminalStatus.SHUTDOWN Then
+                If t.Status = TerminalStatus.DISCONNECTED Or t.Status = TerminalStatus.SHUTDOWN Then
 
                     ' Remove
                     RemoveFromConnectedTerminals(t)

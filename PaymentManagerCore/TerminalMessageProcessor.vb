@@ -32,7 +32,7 @@ Public Class TerminalMessageProcessor
         Dim message As Message = CType(state, Message)
         Try
             Select Case message.MessageType
-                Case MessageType.CloseBill
+                Case MessageType.CLOSEBILL
                     ' The terminal goes Idle once the handler is built, before its ProcessMessage
                     ' runs. GetVAT and Result do the same.
                     message.MessageProcessor = New CloseBill_MessageProcessor(mLogger, message, mTerminal, mPaymentManager)
@@ -40,21 +40,21 @@ Public Class TerminalMessageProcessor
                     mTerminal.Status = TerminalStatus.CONNECTED
                 Case MessageType.BILLLIST
                     message.MessageProcessor = New BillList_MessageProcessor(message, mLogger, mPaymentManager, mTerminal)
-                Case MessageType.GetBill
+                Case MessageType.GETBILL
                     message.MessageProcessor = New GetBill_MessageProcessor(message, mLogger, mPaymentManager, mTerminal)
-                Case MessageType.PrintBill
+                Case MessageType.PRINTBILL
                     message.MessageProcessor = New PrintBill_MessageProcessor(message, mPaymentManager, mTerminal)
-                Case MessageType.GetPrintBill
+                Case MessageType.GETPRINTBILL
                     message.MessageProcessor = New GetPrintBill_MessageProcessor(message, mLogger, mPaymentManager, mTerminal)
-                Case MessageType.GetVAT
+                Case MessageType.GETVAT
                     message.MessageProcessor = New GetVAT_MessageProcessor(mLogger, message, mTerminal, mPaymentManager, mSettings)
                     ' FIXED: Temporary Fix - Close Bill message does not seem to receive final response.
                     mTerminal.Status = TerminalStatus.CONNECTED
-                Case MessageType.Result
+                Case MessageType.RESULT
                     message.MessageProcessor = New Result_MessageProcessor(mLogger, message, mTerminal, mPaymentManager)
                     ' FIXED: Temporary Fix - Close Bill message does not seem to receive final response.
                     mTerminal.Status = TerminalStatus.CONNECTED
-                Case MessageType.Waiter
+                Case MessageType.WAITER
                     message.MessageProcessor = New Waiter_MessageProcessor(message, mTerminal, mPaymentManager)
                 Case Else
                     ' No processor is assigned, so no handler runs and only this response is set.
