@@ -59,8 +59,8 @@ Public Class ucTerminalListPanel
     End Sub
 
 
-    Public Sub Remove(ByVal RI As ucTerminalEntry)
-        Me.Controls.Remove(RI)
+    Public Sub Remove(ByVal entry As ucTerminalEntry)
+        Me.Controls.Remove(entry)
         ' This local shadows the field; it starts at 0 and is copied back after the loop.
         Dim intNextControlHeight As Integer
         Dim CurrentPOS As ucTerminalEntry

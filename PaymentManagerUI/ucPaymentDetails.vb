@@ -24,11 +24,11 @@ Public Class ucPaymentDetails
         Dim strExeFilePath As String = Application.StartupPath
         Select Case Payment.Status
 
-            Case PaymentStatus.Locked
+            Case PaymentStatus.LOCKED
                 pbPaymentStatus.Image = My.Resources.Lock
-            Case PaymentStatus.Processed
+            Case PaymentStatus.PROCESSED
                 pbPaymentStatus.Image = My.Resources.Completed
-            Case PaymentStatus.UnLocked
+            Case PaymentStatus.UNLOCKED
                 pbPaymentStatus.Image = My.Resources.Unlock
             Case PaymentStatus.CANCELLED
                 pbPaymentStatus.Image = My.Resources.Delete

@@ -82,17 +82,17 @@ Public Class ucTerminalEntry
                 Me.lblOperation.Text = ""
             Case TerminalOperation.BILLLIST
                 Me.lblOperation.Text = "Fetching Payments"
-            Case TerminalOperation.CloseBill
+            Case TerminalOperation.CLOSEBILL
                 Me.lblOperation.Text = "Close Bill"
-            Case TerminalOperation.GetBill
+            Case TerminalOperation.GETBILL
                 Me.lblOperation.Text = "Get Bill"
-            Case TerminalOperation.GetVAT
+            Case TerminalOperation.GETVAT
                 Me.lblOperation.Text = "Get VAT"
-            Case TerminalOperation.PrintBill
+            Case TerminalOperation.PRINTBILL
                 Me.lblOperation.Text = "Print Bill"
-            Case TerminalOperation.Result
+            Case TerminalOperation.RESULT
                 Me.lblOperation.Text = "Result"
-            Case TerminalOperation.WaiterValidation
+            Case TerminalOperation.WAITERVALIDATION
                 Me.lblOperation.Text = "Waiter validation"
         End Select
 

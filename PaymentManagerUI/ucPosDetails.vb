@@ -1,7 +1,7 @@
 Public Class ucPosDetails
 
     Private Property mPos As PaymentManagerContracts.IPOS
-    Private Property mGuiController As PaymentManagerAPIWrapper.GUIController
+    Private mGuiController As PaymentManagerAPIWrapper.GUIController
 
     Public Event Reload()
 

@@ -51,8 +51,8 @@ Partial Public Class ucPaymentListPanel
         Me.Controls.Add(lbl)
     End Sub
 
-    Public Overloads Sub Remove(ByVal RI As ucPaymentEntry)
-        Me.Controls.Remove(RI)
+    Public Overloads Sub Remove(ByVal entry As ucPaymentEntry)
+        Me.Controls.Remove(entry)
 
         Dim i As Integer
         ' Restacks the remaining entries in Controls order. Removing the middle one of three

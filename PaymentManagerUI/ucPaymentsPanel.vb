@@ -81,8 +81,8 @@ Public Class ucPaymentsPanel
         If Me.PaymentDetailsPanel.InvokeRequired Then
             Me.PaymentDetailsPanel.Invoke(New delClearDetails(AddressOf ClearDetails), New Object() {paymentId})
         ElseIf PaymentDetailsPanel.Controls.Count > 0 Then
-            Dim selectedDr As ucPaymentEntry = Me.PaymentListPanel.SelectedItem
-            If Not selectedDr Is Nothing AndAlso selectedDr.Payment.Id = paymentId Then
+            Dim selectedEntry As ucPaymentEntry = Me.PaymentListPanel.SelectedItem
+            If Not selectedEntry Is Nothing AndAlso selectedEntry.Payment.Id = paymentId Then
                 'Clear the controls
                 Me.PaymentDetailsPanel.Controls.Clear()
                 ' Reload is raised only when the deleted payment is the one shown in the details

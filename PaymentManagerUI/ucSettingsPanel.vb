@@ -39,23 +39,23 @@ Public Class ucSettingsPanel
         newSettings.CloseBillSettings.FileExtension = Me.tbCloseBillExtension.Text
         newSettings.CloseBillSettings.IPAddress = Me.ucCloseBillIp.IPAddress
         If Me.cbUseTextCloseBill.Checked Then
-            newSettings.CloseBillSettings.Method = POSRouteType.Text
+            newSettings.CloseBillSettings.Method = POSRouteType.TEXT
         Else
             newSettings.CloseBillSettings.Method = POSRouteType.SOCKET
         End If
         newSettings.CloseBillSettings.PortNumber = Convert.ToInt32(Me.numCloseBillPort.Value)
-        newSettings.CloseBillSettings.WildCard = Me.tbCloseBillPrefix.Text
+        newSettings.CloseBillSettings.Wildcard = Me.tbCloseBillPrefix.Text
         newSettings.CloseBillSettings.FilePath = Me.tbCloseBillPath.Text
 
         newSettings.WaiterValidationSettings.FileExtension = Me.tbWaiterValidationExtension.Text
         newSettings.WaiterValidationSettings.IPAddress = Me.ucWaiterValIp.IPAddress
         If Me.cbUseTextWaiterValidation.Checked Then
-            newSettings.WaiterValidationSettings.Method = POSRouteType.Text
+            newSettings.WaiterValidationSettings.Method = POSRouteType.TEXT
         Else
             newSettings.WaiterValidationSettings.Method = POSRouteType.SOCKET
         End If
         newSettings.WaiterValidationSettings.PortNumber = Convert.ToInt32(Me.numWaiterValidationPort.Value)
-        newSettings.WaiterValidationSettings.WildCard = Me.tbWaiterValidationPrefix.Text
+        newSettings.WaiterValidationSettings.Wildcard = Me.tbWaiterValidationPrefix.Text
         newSettings.WaiterValidationSettings.FilePath = Me.tbWaiterValidationPath.Text
 
         newSettings.VATSettings.FileExtension = Me.tbVatExtension.Text
@@ -78,7 +78,7 @@ Public Class ucSettingsPanel
             sendNewSettingsThread.IsBackground = True
             sendNewSettingsThread.Priority = ThreadPriority.Lowest
             sendNewSettingsThread.Start()
-            'show progress to capture first progress token
+            'show progress to capture first progress percentage
             ShowProgress(newSettings)
         Else
             MessageBox.Show("Settings have not changed!")
@@ -103,8 +103,8 @@ Public Class ucSettingsPanel
         ' The loop runs on the UI thread, so the form handles no input until it ends. The service
         ' reports how far the update has got, so each poll's value is shown as it is.
         While Me.ProgressBar1.Value < 100
-            Dim token As Integer = Convert.ToInt32(Me.mGuiController.GetProgressPercentage())
-            Me.ProgressBar1.Value = token
+            Dim percentage As Integer = Convert.ToInt32(Me.mGuiController.GetProgressPercentage())
+            Me.ProgressBar1.Value = percentage
 
             'Prevent from looping forever
             If DateTime.Now > startTime.AddSeconds(30) Then
@@ -167,7 +167,7 @@ Public Class ucSettingsPanel
         ' 0 to 65535, so a stored port outside that range fails here.
         Me.numCloseBillPort.Value = Me.Settings.CloseBillSettings.PortNumber
         Me.tbCloseBillPrefix.Text = Me.Settings.CloseBillSettings.Wildcard
-        If Me.Settings.CloseBillSettings.Method = POSRouteType.Text Then
+        If Me.Settings.CloseBillSettings.Method = POSRouteType.TEXT Then
             Me.cbUseTextCloseBill.Checked = True
         Else
             Me.cbUseTextCloseBill.Checked = False
@@ -182,7 +182,7 @@ Public Class ucSettingsPanel
         Me.tbWaiterValidationExtension.Text = Me.Settings.WaiterValidationSettings.FileExtension
         Me.tbWaiterValidationPath.Text = Me.Settings.WaiterValidationSettings.FilePath
         Me.tbWaiterValidationPrefix.Text = Me.Settings.WaiterValidationSettings.Wildcard
-        If Me.Settings.WaiterValidationSettings.Method = POSRouteType.Text Then
+        If Me.Settings.WaiterValidationSettings.Method = POSRouteType.TEXT Then
             Me.cbUseTextWaiterValidation.Checked = True
         Else
             Me.cbUseTextWaiterValidation.Checked = False

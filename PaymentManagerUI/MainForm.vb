@@ -15,7 +15,7 @@ Public Class MainForm
         About
     End Enum
 
-    Private mGUIController As GUIController
+    Private mGuiController As GUIController
     Private mLoggingPanel As ucLogPanel
     Private mCurrentPanel As PanelTypes
     Private mPosPanel As ucPosPanel
@@ -43,7 +43,7 @@ Public Class MainForm
         AddHandler Application.ThreadException, AddressOf UnhandledUIExceptionHandler
 
         Try
-            mGUIController = New GUIController
+            mGuiController = New GUIController
 
             mSocketServer = New PaymentManagerCore.SocketServer(29050, mLogger)
             AddHandler mSocketServer.ClientConnected, AddressOf ClientConnectedEventHandler
@@ -52,7 +52,7 @@ Public Class MainForm
             'Add current ip-port to payment manager service
             Dim hostName = System.Net.Dns.GetHostName
             Dim ipAddress = System.Net.Dns.GetHostByName(hostName).AddressList.GetValue(0).ToString
-            mGUIController.RegisterClient(ipAddress, 29050)
+            mGuiController.RegisterClient(ipAddress, 29050)
 
             spltBtnMenuPos.DropDownMenu.Items.Add("Add new POS", Nothing, AddressOf AddNewPosHandler)
         Catch ex As Exception
@@ -75,10 +75,10 @@ Public Class MainForm
     End Sub
 
     Private Sub spltBtnMenuPos_Click(sender As Object, e As EventArgs) Handles spltBtnMenuPos.Click
-        Dim posStr = mGUIController.GetPos()
+        Dim posStr = mGuiController.GetPos()
         Dim positions = Utilities.XmlDeserializeObject(Of List(Of Pos))(posStr)
 
-        mPosPanel = New ucPosPanel(positions, mGUIController)
+        mPosPanel = New ucPosPanel(positions, mGuiController)
 
         AddHandler mPosPanel.Reload, AddressOf ReloadPosPage
 
@@ -89,10 +89,10 @@ Public Class MainForm
     End Sub
 
     Private Sub btnMenuPayments_Click(sender As Object, e As EventArgs) Handles btnMenuPayments.Click
-        Dim paymentsStr = mGUIController.GetPayments()
+        Dim paymentsStr = mGuiController.GetPayments()
         Dim payments = Utilities.XmlDeserializeObject(Of List(Of Payment))(paymentsStr)
 
-        mPaymentPanel = New ucPaymentsPanel(payments, mGUIController)
+        mPaymentPanel = New ucPaymentsPanel(payments, mGuiController)
         AddHandler mPaymentPanel.Reload, AddressOf ReloadPaymentsPage
 
         pnlContentHolder.Controls.Clear()
@@ -102,9 +102,9 @@ Public Class MainForm
     End Sub
 
     Private Sub btnMenuSettings_Click(sender As Object, e As EventArgs) Handles btnMenuSettings.Click
-        Dim settingsStr = mGUIController.GetSettings()
+        Dim settingsStr = mGuiController.GetSettings()
         Dim currentSettings = Utilities.XmlDeserializeObject(Of Settings)(settingsStr)
-        Dim settingsPanel As New ucSettingsPanel(currentSettings, mGUIController)
+        Dim settingsPanel As New ucSettingsPanel(currentSettings, mGuiController)
         pnlContentHolder.Controls.Clear()
         pnlContentHolder.Controls.Add(settingsPanel)
         pnlContentHolder.Visible = True
@@ -117,10 +117,10 @@ Public Class MainForm
     End Sub
 
     Private Sub btnMenuTerminals_Click(sender As Object, e As EventArgs) Handles btnMenuTerminals.Click
-        Dim terminalStr = mGUIController.GetTerminals()
+        Dim terminalStr = mGuiController.GetTerminals()
         Dim terminals = Utilities.XmlDeserializeObject(Of List(Of Terminal))(terminalStr)
 
-        mTerminalPanel = New ucTerminalPanel(terminals, mGUIController)
+        mTerminalPanel = New ucTerminalPanel(terminals, mGuiController)
         pnlContentHolder.Controls.Clear()
         pnlContentHolder.Controls.Add(mTerminalPanel)
         pnlContentHolder.Visible = True
@@ -128,7 +128,7 @@ Public Class MainForm
     End Sub
 
     Private Sub AddNewPosHandler()
-        Dim addPosForm As New AddPosForm(mGUIController)
+        Dim addPosForm As New AddPosForm(mGuiController)
         addPosForm.ShowDialog()
         spltBtnMenuPos.PerformClick()
     End Sub

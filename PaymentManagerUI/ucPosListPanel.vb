@@ -74,9 +74,9 @@ Public Class ucPosListPanel
         Dim offset As Integer
 
         ' Repacks the remaining entries from the top, in collection order, so no gap is left.
-        For Each poscontrol As ucPosEntry In Me.Controls()
-            poscontrol.Top = offset
-            offset += poscontrol.Height
+        For Each posControl As ucPosEntry In Me.Controls()
+            posControl.Top = offset
+            offset += posControl.Height
         Next
 
         intNextControlHeight = offset
