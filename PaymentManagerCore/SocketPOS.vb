@@ -21,6 +21,11 @@ Public Class SocketPOS
     Public Property PortNumber As Integer Implements ISocketPOS.PortNumber
 #End Region
 
+    ''' <summary>
+    ''' The till's latest connection. Only its disconnection marks the POS disconnected.
+    ''' </summary>
+    Private mClient As ISocketClient
+
 #Region " PRIVATE METHODS  "
 
     ''' <summary>
@@ -30,6 +35,7 @@ Public Class SocketPOS
         If client IsNot Nothing AndAlso client.ClientType = ClientType.Socket Then
             AddHandler client.ClientDisconnected, AddressOf ClientDisconnectedEventHandler
             AddHandler client.MessageReceived, AddressOf MessageReceivedEventHandler
+            mClient = client
         Else
             Throw New ArgumentException("Invalid client object")
         End If
@@ -53,7 +59,11 @@ Public Class SocketPOS
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Private Sub ClientDisconnectedEventHandler(ByVal sender As Object, ByVal e As PaymentManagerContracts.ClientDisconnectedEventArgs)
-        Status = POSStatus.DISCONNECTED
+        ' A till connects anew for each message, so an earlier connection that closes once the next
+        ' one is open leaves the POS connected.
+        If e.Client Is mClient Then
+            Status = POSStatus.DISCONNECTED
+        End If
         ' Unsubscribing both handlers stops the dropped client from reaching this POS. The sender
         ' is assumed to be an ISocketClient.
         RemoveHandler e.Client.MessageReceived, AddressOf MessageReceivedEventHandler
